@@ -348,7 +348,7 @@ Module CommonModule
 
     'Plays letter sound
     Public Sub PlayLetterSound(ByVal aGameId As Integer, Optional ByVal anIsClickSnd As Boolean = False, Optional ByVal anIsSync As Boolean = False)
-        If Not g_Profile.m_LetterSound(g_GameId) Then
+        If g_Profile.m_LetterSound(g_GameId) = 0 Then
             Return 'No sound selected
         End If
         ' The click sound replaces the random show sound rather than preceding it.
@@ -361,7 +361,7 @@ Module CommonModule
 
     'Plays word sound
     Public Sub PlayWordSound(ByVal aGameId As Integer)
-        If Not g_Profile.m_WordSound(g_GameId) Then
+        If g_Profile.m_WordSound(g_GameId) = 0 Then
             Return 'No sound selected
         End If
         ' Word sounds are always played synchronously.
@@ -384,7 +384,7 @@ Module CommonModule
         ' Closed before the profile check, so the previous tune stops even when end music is
         ' turned off.
         aMMedia.CloseMedia() 'Close any previous songs, if any
-        If Not g_Profile.m_EndMusic(aGameId) Then
+        If g_Profile.m_EndMusic(aGameId) = 0 Then
             Return 10 'no end music selected  
         End If
         ' Same leading-zero naming as backgrounds: 3 gives "end03.mp3".

@@ -281,7 +281,7 @@ Public Class MenuForm
 
         m_StopBtn.m_bVisible = g_Profile.m_StopMenuBtn
 
-        If Not g_Profile.m_MenuMusic Then
+        If g_Profile.m_MenuMusic = 0 Then
             m_Music.StopMedia()
         End If
 
