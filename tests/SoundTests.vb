@@ -53,12 +53,16 @@ Public Class SoundTests
                        g_Profile.m_LetterSound(g_GameId) = aOn
                        g_Profile.m_WordSound(g_GameId) = aOn
                    End Sub)
-                PlaySoundAPI(Nothing)
-                PlayLetterSound(g_GameId, False, True)
-                Assert.Equal(aOn = 1, Playing() IsNot Nothing)
-                PlaySoundAPI(Nothing)
-                PlayWordSound(g_GameId)
-                Assert.Equal(aOn = 1, Playing() IsNot Nothing)
+                Assert.Equal(aOn = 1, UI(Function()
+                                             PlaySoundAPI(Nothing)
+                                             PlayLetterSound(g_GameId, False, True)
+                                             Return Playing() IsNot Nothing
+                                         End Function))
+                Assert.Equal(aOn = 1, UI(Function()
+                                             PlaySoundAPI(Nothing)
+                                             PlayWordSound(g_GameId)
+                                             Return Playing() IsNot Nothing
+                                         End Function))
             Next
         Finally
             UI(Sub()

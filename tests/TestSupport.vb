@@ -5,7 +5,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' Starts the program once per test process as a user does (My.MyApplication.Run on its own UI
-''' thread, with HOME in a new temporary folder), and lets tests act on its forms through that
+''' thread), and lets tests act on its forms through that
 ''' thread. Message boxes are closed as they appear and their texts kept in Messages. The demo
 ''' licence stays in force: each game opens once per process.
 ''' </summary>
@@ -19,9 +19,8 @@ Public Module TestSupport
     Public Function Menu() As MenuForm
         SyncLock Messages
             If m_Menu Is Nothing Then
-                Home = IO.Path.Combine(IO.Path.GetTempPath(), "lam-tests-" & Guid.NewGuid().ToString("N"))
-                IO.Directory.CreateDirectory(Home)
-                Environment.SetEnvironmentVariable("HOME", Home)
+                ' The test command points HOME at a new empty folder, the data folder's parent.
+                Home = Environment.GetEnvironmentVariable("HOME")
                 Dim aThread As New Thread(Sub() Call New Letters_And_More.My.MyApplication().Run(New String() {}))
                 aThread.SetApartmentState(ApartmentState.STA)
                 aThread.IsBackground = True
