@@ -165,7 +165,7 @@ Public Class SpriteClass
 
         Dim bitmap As Bitmap
         Try
-            bitmap = New Bitmap(aPath)
+            bitmap = New Bitmap(aPath.Replace("\", IO.Path.DirectorySeparatorChar))
         Catch ex As Exception
             ' On any failure to open the file, a blank 60x60 bitmap with a 1-pixel black
             ' border is used instead. The sprite still gets a frame and a visible outline.
