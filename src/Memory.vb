@@ -132,6 +132,28 @@ Public Class Memory
 
     End Sub
 
+    Private Sub SetupForm()
+        Dim cols As Integer = 4
+
+        m_StopBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_StopBtn.SetPos(10, 10)
+        m_NextBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_NextBtn.SetPos(Me.ClientRectangle.Width - m_NextBtn.m_Rect.Width - 10, 10)
+
+        ' The frame fills the client below the buttons, with a 5% margin at the sides and bottom.
+        m_FrameRect = New Rectangle(Me.ClientRectangle.Width * 0.05, Me.ClientRectangle.Height * 0.1, Me.ClientRectangle.Width * 0.9, Me.ClientRectangle.Height * 0.85)
+
+        ' The card area leaves 6% of the frame on each side for the frame's border art.
+        m_CardAreaRect = m_FrameRect
+        m_CardAreaRect.Inflate(-m_FrameRect.Width * 0.06, -m_FrameRect.Height * 0.06)
+
+        ' Four columns, five for 20 cards, so 4..20 cards give 4x1, 4x2, 4x3, 4x4 and 5x4 grids.
+        ' The cells keep a 4:3 shape and the grid is centred in the card area.
+        If (m_NumCards > 16) Then cols = 5
+        FitRectCollToArea(m_CardPos, m_CardAreaRect, cols, m_NumCards \ cols, 10, 10, True, 4, 3, True)
+
+    End Sub
+
     Private Sub NewGame()
         Dim i As Integer
         Dim capCard, nonCapCard As SpriteClass

@@ -108,6 +108,49 @@ Public Class WordFarm
         RewardTimer.Stop()
     End Sub
 
+    Private Sub SetupForm()
+        Dim cnt As Integer
+        Dim doorW As Single
+        Dim rect As Rectangle
+        Dim spr As SpriteClass
+
+        m_BgImage.SetRect(ClientRectangle)
+        m_StopBtn.SetHeight(ClientRectangle.Height * 0.07, True)
+        m_StopBtn.SetPos(10, 10)
+        m_NextBtn.SetHeight(ClientRectangle.Height * 0.07, True)
+        m_NextBtn.SetPos(ClientRectangle.Width - m_NextBtn.m_Rect.Width - 10, 10)
+
+        ' The house starts below the alphabet row and leaves the right 30% of the width free for
+        ' the reward.
+        m_House.SetRect(New Rectangle(ClientRectangle.Width * 0.05, ClientRectangle.Height * 0.15, ClientRectangle.Width * 0.65, ClientRectangle.Height * 0.8))
+
+        ' The window sits centred in the upper part of the house, the picture 10% inside it.
+        m_Window.SetRect(New Rectangle(m_House.m_Rect.X + m_House.m_Rect.Width * 0.3, m_House.m_Rect.Y + m_House.m_Rect.Height * 0.08, m_House.m_Rect.Width * 0.4, m_House.m_Rect.Height * 0.4))
+        m_ImagePosRect = Rectangle.Round(m_Window.m_Rect)
+        m_ImagePosRect.Inflate(-m_ImagePosRect.Width * 0.1, -m_ImagePosRect.Height * 0.1)
+
+        ' Eight doors in a row over 90% of the house width, each with 10% of its share as gap.
+        ' Y is from the top of the house; SetupNextWord adds the house's Y.
+        doorW = m_House.m_Rect.Width * 0.9 / 8
+        m_DoorsPos.Clear()
+        For cnt = 1 To 8
+            rect = New Rectangle(m_House.m_Rect.X + m_House.m_Rect.Width * 0.05 + (cnt - 1) * doorW + doorW * 0.05, m_House.m_Rect.Height * 0.58, doorW * 0.9, m_House.m_Rect.Height * 0.32)
+            m_DoorsPos.Add(rect)
+
+            spr = m_Doors.Item(cnt)
+            spr.SetRect(New Rectangle(rect.X, rect.Y + m_House.m_Rect.Y, rect.Width, rect.Height))
+        Next
+
+        m_Reward.SetHeight(m_House.m_Rect.Height * 0.25, True)
+        m_Reward.m_bVisible = False
+
+        ' StartRndReward puts the reward 1.5 heights above the house's bottom; the band is the
+        ' full width from 2 heights above the bottom down to it.
+        m_RewardRegion = New Region(New Rectangle(0, m_House.m_Rect.Bottom - m_Reward.m_Rect.Height * 2, ClientRectangle.Width, m_Reward.m_Rect.Height * 2))
+
+        m_KeyTable.SetupTable(Me, 5)
+    End Sub
+
     Private Sub NewGame()
         Dim spr As SpriteClass
 
