@@ -123,6 +123,44 @@ Partial Public Class HiddenLetter
         m_Reward.SetHeight(m_WordPos.Height * 1.5, True)
     End Sub
 
+    Private Sub SetupDefaultPositions()
+        Dim lTop As Integer
+        Dim lColW As Integer
+        Dim lRowH As Integer
+        Dim lW As Integer
+        Dim lH As Integer
+        Dim lPos As Rectangle
+
+        m_ItemPos.Clear()
+        m_ContactPos.Clear()
+
+        ' Slots fill the space from 10 px below the buttons to 10 px above the word band, in four
+        ' columns of two rows. A slot takes 75% of its column, so the gap beside it is a third of
+        ' the slot width, room enough for a letter poking out 10% of its width.
+        lTop = m_StopBtn.m_Rect.Bottom + 10
+        lRowH = (Me.ClientRectangle.Height * 0.85 - 5 - 10 - lTop) / 2
+        lH = lRowH * 0.8
+        lColW = Me.ClientRectangle.Width / 4
+        lW = lColW * 0.75
+
+        ' The first column holds only the tree slot, at the left of the tree image (which stands
+        ' at the top left). It is the only slot at Y lTop, since Paint tells the tree's letters by
+        ' their Y.
+        m_TreePos = New Rectangle(m_TreeImage.m_Rect.X + (lColW - lW) / 2, lTop, lW, lH)
+        m_ItemPos.Add(m_TreePos)
+        m_ContactPos.Add(m_TreePos)
+
+        ' The other columns hold six slots, each set down a little from the top of its cell (odd
+        ' columns further), so no Y equals the tree slot's. m_ContactPos keeps them in scan order.
+        For lRow As Integer = 0 To 1
+            For lCol As Integer = 1 To 3
+                lPos = New Rectangle(lCol * lColW + (lColW - lW) / 2, lTop + lRow * lRowH + (lRowH - lH) * (1 + lCol Mod 2) / 2, lW, lH)
+                m_ItemPos.Add(lPos)
+                m_ContactPos.Add(lPos)
+            Next
+        Next
+    End Sub
+
     Private Sub NewGame()
         Dim lWord As WordDataClass
         Dim lStep As Single

@@ -91,6 +91,43 @@ Public Class WordLaundry
 
 	End Sub
 
+	Private Sub SetupForm()
+		Dim r As Rectangle
+		Dim lW As Single
+		Dim i As Integer
+
+		m_BgImage.SetRect(Me.ClientRectangle)
+
+		m_StopBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+		m_StopBtn.SetPos(10, 10)
+		m_NextBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+		m_NextBtn.SetPos(Me.ClientRectangle.Width - m_NextBtn.m_Rect.Width - 10, 10)
+
+		' Below the key row: the window on the left (5% to 40% of the width) and the sheet on the
+		' right (50% to 90%), both from 15% to 60% of the height.
+		r = New Rectangle(Me.ClientRectangle.Width * 0.05, Me.ClientRectangle.Height * 0.15, Me.ClientRectangle.Width * 0.35, Me.ClientRectangle.Height * 0.45)
+		m_Window.PlaceInRect(r, 0, True)
+
+		' Only one bird shows at a time, so all three sit at one place: the lower half of the
+		' window.
+		r = New Rectangle(m_Window.m_Rect.X, m_Window.m_Rect.Y + m_Window.m_Rect.Height / 2, m_Window.m_Rect.Width, m_Window.m_Rect.Height / 2)
+		m_BirdCorrect.PlaceInRect(r, 0, True)
+		m_BirdWrong.PlaceInRect(r, 0, True)
+		m_BirdQuestion.PlaceInRect(r, 0, True)
+
+		m_SheetTextRect = New Rectangle(Me.ClientRectangle.Width * 0.5, Me.ClientRectangle.Height * 0.15, Me.ClientRectangle.Width * 0.4, Me.ClientRectangle.Height * 0.45)
+
+		' Eight letter slots in a row, left to right, from 10% to 90% of the width and 65% to 80%
+		' of the height, 5 px apart.
+		m_LetterPosRect.Clear()
+		lW = Me.ClientRectangle.Width * 0.8 / 8
+		For i = 0 To 7
+			m_LetterPosRect.Add(New RectangleF(Me.ClientRectangle.Width * 0.1 + i * lW, Me.ClientRectangle.Height * 0.65, lW - 5, Me.ClientRectangle.Height * 0.15))
+		Next i
+
+		m_KeyTable.SetupTable(Me, 5)
+	End Sub
+
 	Private Sub LoadRndReward()
 
 		m_Reward.CleanUp()
@@ -263,6 +300,18 @@ Public Class WordLaundry
 			Sprite.m_bTextVisible = False
 
 		Next i
+
+	End Sub
+
+	Private Sub SetLettersOnSheet()
+		Dim Sprite As SpriteClass
+
+		' Every letter fills the whole sheet; LetterTimer shows them one at a time.
+		For Each Sprite In m_LetterColl
+			Sprite.m_TextRect = m_SheetTextRect
+			Sprite.SetDrawText(Sprite.m_Text, Me)
+			Sprite.m_bTextVisible = False
+		Next Sprite
 
 	End Sub
 

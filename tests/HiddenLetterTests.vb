@@ -1,0 +1,14 @@
+Public Class HiddenLetterTests
+
+    <Fact>
+    Public Sub ChoosingTheRightLetterFillsABlank()
+        Dim aForm As HiddenLetter = OpenGame(Of HiddenLetter)(3)
+        Dim aBlank As SpriteClass = UI(Function() CType(GetField(aForm, "m_WordLetters"), Collection).Cast(Of SpriteClass)().First(Function(s) Not s.m_bVisible))
+        Dim aChoice As SpriteClass = UI(Function() CType(GetField(aForm, "m_SelectLetters"), Collection).Cast(Of SpriteClass)().First(Function(s) UCase(s.m_Text) = UCase(aBlank.m_Text)))
+
+        Click(aForm, aChoice.m_Rect)
+        Assert.True(WaitFor(Function() UI(Function() aBlank.m_bVisible)), "the right letter did not fill the blank")
+        CloseGame(aForm)
+    End Sub
+
+End Class
