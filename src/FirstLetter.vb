@@ -83,6 +83,71 @@ Public Class FirstLetter
     End Sub
 
     '=================================================================================================
+    ' Place buttons, frame, quadrants, letter boxes, centre and rewards
+    '=================================================================================================
+    Private Sub SetupForm()
+        Dim i As Integer
+        Dim drop As SpriteClass
+        Dim q As Rectangle
+        Dim w As Integer
+        Dim h As Integer
+
+        m_StopBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_StopBtn.SetPos(10, 10)
+        m_NextBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_NextBtn.SetPos(Me.ClientRectangle.Width - m_NextBtn.m_Rect.Width - 10, 10)
+
+        ' The frame is 70% of each side, centred, so its cross lies on the client centre and the
+        ' bottom 15% is left for the flowers.
+        m_FrameRect.Width = Me.ClientRectangle.Width * 0.7
+        m_FrameRect.Height = Me.ClientRectangle.Height * 0.7
+        m_FrameRect.X = Me.ClientRectangle.Width / 2 - m_FrameRect.Width / 2
+        m_FrameRect.Y = Me.ClientRectangle.Height / 2 - m_FrameRect.Height / 2
+
+        ' Quadrants in the order top left, top right, bottom left, bottom right; the ID is the
+        ' corner letter's 1-based number.
+        w = m_FrameRect.Width / 2
+        h = m_FrameRect.Height / 2
+        For i = 0 To 3
+            q = New Rectangle(m_FrameRect.X + (i Mod 2) * w, m_FrameRect.Y + (i \ 2) * h, w, h)
+            drop = New SpriteClass
+            drop.m_Rect = q
+            drop.m_ID = (i + 1).ToString()
+            drop.m_bVisible = True
+            m_DropPos.Add(drop)
+
+            ' The letter box is 22% of the quadrant, 2% in from its outer corner, so it stays out
+            ' of the middle half where the items land.
+            m_LetterPos(i).Width = w * 0.22
+            m_LetterPos(i).Height = h * 0.22
+            If i Mod 2 = 0 Then
+                m_LetterPos(i).X = q.X + w * 0.02
+            Else
+                m_LetterPos(i).X = q.Right - w * 0.02 - m_LetterPos(i).Width
+            End If
+            If i < 2 Then
+                m_LetterPos(i).Y = q.Y + h * 0.02
+            Else
+                m_LetterPos(i).Y = q.Bottom - h * 0.02 - m_LetterPos(i).Height
+            End If
+        Next
+        m_LetterCenter.SetRect(m_LetterPos(0))
+
+        ' Items appear at the client centre at most half a quadrant in size.
+        m_Center.SetHeight(h / 2, True)
+        m_Center.CenterRect(Me.ClientRectangle)
+
+        m_SmileReward.SetHeight(Me.ClientRectangle.Height * 0.5, True)
+        m_SmileReward.CenterRect(Me.ClientRectangle)
+        m_RoseReward.SetHeight(Me.ClientRectangle.Height * 0.5, True)
+        m_RoseReward.CenterRect(Me.ClientRectangle)
+        m_HappyReward.SetHeight(Me.ClientRectangle.Height * 0.5, True)
+        m_HappyReward.CenterRect(Me.ClientRectangle)
+
+        SetupFlowers()
+    End Sub
+
+    '=================================================================================================
     ' Form is disposed, clean up
     '=================================================================================================
     Private Sub FirstLetter_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed

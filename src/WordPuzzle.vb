@@ -107,6 +107,36 @@ Public Class WordPuzzle
 
     End Sub
 
+    '**************************************************************************************************
+    Private Sub SetupForm()
+        m_StopBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_StopBtn.SetPos(10, 10)
+        m_NextBtn.SetHeight(Me.ClientRectangle.Height * 0.07, True)
+        m_NextBtn.SetPos(Me.ClientRectangle.Width - m_NextBtn.m_Rect.Width - 10, 10)
+
+        ' The puzzle takes 40% of the width from 5% in, so it ends left of the board at 55%, and
+        ' the board (1.1 times as wide) ends at 99%. It starts at 15% of the height, below the
+        ' buttons, and leaves the lower third for the grass and the rabbit.
+        m_ImagePosRect.X = Me.ClientRectangle.Width * 0.05
+        m_ImagePosRect.Y = Me.ClientRectangle.Height * 0.15
+        m_ImagePosRect.Width = Me.ClientRectangle.Width * 0.4
+        m_ImagePosRect.Height = Me.ClientRectangle.Height * 0.5
+
+        'scenery
+        m_Grass.SetRect(New Rectangle(0, Me.ClientRectangle.Height * 0.8, Me.ClientRectangle.Width, Me.ClientRectangle.Height * 0.2))
+        m_Clouds.SetRect(New Rectangle(0, 0, Me.ClientRectangle.Width, Me.ClientRectangle.Height * 0.15))
+        ' The tree stands on the grass at the right edge.
+        m_Tree.SetHeight(Me.ClientRectangle.Height * 0.6, True)
+        m_Tree.SetPos(Me.ClientRectangle.Width - m_Tree.m_Rect.Width, Me.ClientRectangle.Height * 0.9 - m_Tree.m_Rect.Height)
+
+        ' All three rabbits share one spot on the grass below the puzzle; StartRndRabbit shows one.
+        For Each r As SpriteClass In New SpriteClass() {m_RabbitEar, m_RabbitClap, m_RabbitToe}
+            r.SetHeight(Me.ClientRectangle.Height * 0.25, True)
+            r.SetPos(m_ImagePosRect.X + m_ImagePosRect.Width / 2 - r.m_Rect.Width / 2, Me.ClientRectangle.Height * 0.95 - r.m_Rect.Height)
+            r.m_bVisible = False
+        Next
+    End Sub
+
 #End Region '#Init
 #Region "CleanUp"
     '**************************************************************************************************
