@@ -28,6 +28,29 @@ Public Class KeyTable
 
     End Sub
 
+    ''' <summary>
+    ''' Lays the keys out in AddKey's order as one row in the top strip, between the Stop and Next
+    ''' buttons (10% in from each side) and above the game area that starts at 10% of the height.
+    ''' Example: 1024x768 and 26 keys with gap 5 give keys of about 26x67.
+    ''' </summary>
+    Public Sub SetupTable(ByRef aForm As Form, ByVal aGap As Integer)
+        Dim aRectColl As New Collection
+        Dim aArea As New RectangleF(aForm.ClientRectangle.Width * 0.1, 0, aForm.ClientRectangle.Width * 0.8, aForm.ClientRectangle.Height * 0.1)
+        Dim i As Integer
+
+        FitRectCollToArea(aRectColl, aArea, m_KeySprites.Count, 1, aGap, aGap, False, 0, 0, True)
+
+        For i = 1 To m_KeySprites.Count
+            Dim aSprite As SpriteClass = m_KeySprites(i)
+            aSprite.m_Rect = aRectColl(i)
+            aSprite.m_TextRect = aSprite.m_Rect
+            aSprite.SetDrawText(aSprite.m_Text, aForm)
+        Next
+
+        SetSmallestFont(m_KeySprites)
+
+    End Sub
+
     Public Sub CleanUp()
         For Each aSprite As SpriteClass In m_KeySprites
             aSprite.CleanUp()

@@ -108,6 +108,60 @@ Partial Public Class SettingsForm
         Me.Refresh()
     End Sub
 
+    ''' <summary>
+    ''' Stop, the profile name and Reset share the top 10%; all games and the 12 game buttons (two
+    ''' rows of six) fill 10% to 30%; the checkboxes run in two columns of 13 rows from 32% to 94%,
+    ''' each box with its label beside it; the links take the bottom band.
+    ''' </summary>
+    Private Sub SetupForm()
+        Dim i As Integer
+        Dim aSprite As SpriteClass
+        Dim aCheck As SpriteClass
+        Dim aRectColl As New Collection
+        Dim aW As Single = Me.ClientRectangle.Width
+        Dim aH As Single = Me.ClientRectangle.Height
+        ' With 768 px height each row is 0.62 * 768 / 13 = 36 px, the box 32 px tall.
+        Dim aRowH As Single = aH * 0.62 / 13
+        Dim aColW As Single = aW * 0.47
+        Dim aX As Single
+        Dim aY As Single
+
+        m_BgImage.SetRect(Me.ClientRectangle)
+
+        m_StopBtn.SetHeight(aH * 0.07, True)
+        m_StopBtn.SetPos(10, 10)
+        m_ResetBtn.SetHeight(aH * 0.07, True)
+        m_ResetBtn.SetPos(aW - m_ResetBtn.m_Rect.Width - 10, 10)
+
+        m_ProfileName.m_TextRect = New RectangleF(aW * 0.2, 10, aW * 0.6, aH * 0.07)
+        m_ProfileName.SetDrawText(g_Profile.m_Name, Me)
+
+        m_AllGamesBtn.PlaceInRect(New RectangleF(aW * 0.02, aH * 0.1, aW * 0.16, aH * 0.2), 0, True)
+
+        aSprite = m_MenuColl.Item(1)
+        FitRectCollToArea(aRectColl, New RectangleF(aW * 0.2, aH * 0.1, aW * 0.78, aH * 0.2), 6, 2, 5, 5, True, aSprite.m_OrigW, aSprite.m_OrigH, True)
+        For i = 1 To m_MenuColl.Count
+            aSprite = m_MenuColl.Item(i)
+            aSprite.PlaceInRect(aRectColl(i), 0, True)
+        Next 'i
+
+        ' Boxes 1 to 13 go down the left column and 14 to 26 down the right one.
+        For i = 1 To m_CheckColl.Count
+            aCheck = m_CheckColl.Item(i)
+            aX = aW * 0.02 + ((i - 1) \ 13) * aW * 0.49
+            aY = aH * 0.32 + ((i - 1) Mod 13) * aRowH
+            aCheck.SetHeight(aRowH - 4, True)
+            aCheck.SetPos(aX, aY)
+            aCheck.m_TextRect = New RectangleF(aX + aCheck.m_Rect.Width + 5, aY, aColW - aCheck.m_Rect.Width - 5, aRowH - 4)
+            aCheck.SetDrawText(aCheck.m_Text, Me)
+        Next 'i
+
+        VersionLabel.Top = aH - aH * 0.05
+        ManualLink.Top = VersionLabel.Top
+        HintsLabel.Top = VersionLabel.Top
+
+    End Sub
+
     Private Sub SettingsForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
 
         ' SetDefault runs before Save for a demo licence, so the saved file holds what SetDefault

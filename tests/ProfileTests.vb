@@ -141,7 +141,7 @@ Public Class ProfileTests
 
         UI(Sub() g_Profile.m_GameSettingA(7) = 6)
         Post(Sub() Click(aForm, CType(GetField(aForm, "m_StopBtn"), SpriteClass).m_Rect))
-        Assert.True(WaitFor(Function() OpenForm(Of SettingsForm)() Is Nothing))
+        Assert.True(WaitFor(Function() aForm.IsDisposed))
         Dim aSaved As New Profile
         aSaved.Load(ProFile(UI(Function() g_Title)))
         Assert.Equal(4, aSaved.m_GameSettingA(7))
