@@ -114,6 +114,8 @@ Public Class ProfileTests
         End SyncLock
         Post(Sub() CallMethod(aForm.AddPic, "OnClick", EventArgs.Empty))
         Assert.True(WaitFor(Function() Messages.Contains("DEMO - DEMO - DEMO")))
+        ' The screen takes clicks again once the message box has returned.
+        Assert.True(WaitFor(Function() UI(Function() Not CBool(GetField(aForm, "inEvent")))))
 
         UI(Sub() aForm.ProfileList.Text = "Bert")
         Post(Sub() CallMethod(aForm.OKPic, "OnClick", EventArgs.Empty))
