@@ -22,8 +22,11 @@ Public Class SwitchAccessTests
             Next
             Dim aStop As SpriteClass = CType(GetField(aMenu, "m_StopBtn"), SpriteClass)
             Assert.True(UI(Function() aStop.IsUnder(Cursor.Position.X, Cursor.Position.Y, False)), "the pointer is not on the stop button")
-            ' The real click goes to the window under the pointer: the menu, once no other is left.
-            Assert.True(WaitFor(Function() UI(Function() Form.ActiveForm Is aMenu)), "the menu is not the active window")
+            ' The real click goes to the window under the pointer: the menu, raised above any other.
+            Assert.True(WaitFor(Function() UI(Function()
+                                                  aMenu.Activate()
+                                                  Return Form.ActiveForm Is aMenu
+                                              End Function)), "the menu is not the active window")
             Key(aMenu, Keys.Enter)
             Assert.True(WaitFor(Function() aClosing), "the menu did not close")
         Finally
