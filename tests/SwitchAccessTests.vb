@@ -14,6 +14,8 @@ Public Class SwitchAccessTests
                AddHandler aMenu.FormClosing, aHandler
                g_Profile.m_TwoContacts = 1
                CallMethod(aMenu, "AddContacts")
+               ' The real click goes to the window under the pointer: the menu, kept above any other.
+               aMenu.TopMost = True
            End Sub)
         Try
             ' Space steps over the twelve tiles, then onto the stop button; Enter clicks there.
@@ -22,16 +24,12 @@ Public Class SwitchAccessTests
             Next
             Dim aStop As SpriteClass = CType(GetField(aMenu, "m_StopBtn"), SpriteClass)
             Assert.True(UI(Function() aStop.IsUnder(Cursor.Position.X, Cursor.Position.Y, False)), "the pointer is not on the stop button")
-            ' The real click goes to the window under the pointer: the menu, raised above any other.
-            Assert.True(WaitFor(Function() UI(Function()
-                                                  aMenu.Activate()
-                                                  Return Form.ActiveForm Is aMenu
-                                              End Function)), "the menu is not the active window")
             Key(aMenu, Keys.Enter)
             Assert.True(WaitFor(Function() aClosing), "the menu did not close")
         Finally
             UI(Sub()
                    RemoveHandler aMenu.FormClosing, aHandler
+                   aMenu.TopMost = False
                    g_Profile.m_TwoContacts = 0
                    CallMethod(aMenu, "AddContacts")
                End Sub)

@@ -28,13 +28,15 @@ Public Module TestSupport
                 Assert.True(WaitFor(Function() Application.OpenForms.Count > 0 AndAlso Application.OpenForms(0).IsHandleCreated, 20), "MenuForm did not open")
                 m_Menu = CType(Application.OpenForms(0), MenuForm)
                 m_Watcher = New Threading.Timer(AddressOf CloseMessageBoxes, Nothing, 100, 100)
-                ' The program ends as a user ends it, before the test host goes: Mono crashes
-                ' when it has to abort a thread that still runs a message loop.
-                AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
-                                                                     m_Watcher.Dispose()
-                                                                     m_Menu.BeginInvoke(New Action(AddressOf m_Menu.Close))
-                                                                     aThread.Join(10000)
-                                                                 End Sub
+                ' The program ends as a user ends it, before the test host (or its domain) goes: Mono
+                ' crashes when it has to abort a thread that still runs a message loop.
+                Dim aEnd As EventHandler = Sub()
+                                               m_Watcher.Dispose()
+                                               m_Menu.BeginInvoke(New Action(AddressOf m_Menu.Close))
+                                               aThread.Join(10000)
+                                           End Sub
+                AddHandler AppDomain.CurrentDomain.ProcessExit, aEnd
+                AddHandler AppDomain.CurrentDomain.DomainUnload, aEnd
                 ' The splash ends when the menu lays out its tiles and hides the splash image.
                 Assert.True(WaitFor(Function() UI(Function() Not CType(GetField(m_Menu, "m_SplashBg"), SpriteClass).m_bVisible), 20), "the splash did not end")
             End If
