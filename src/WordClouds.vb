@@ -474,7 +474,7 @@ Partial Public Class WordClouds
         ' clouds and letters.
         For Each ActCloud As SpriteClass In m_Clouds
             ActCloud.Draw(e.Graphics, False)
-            ActCloud.DrawString(e.Graphics, False)
+            If (ActCloud.m_bVisible) Then ActCloud.DrawString(e.Graphics, False)
         Next
 
         m_SmallLetter.Draw(e.Graphics, False)
