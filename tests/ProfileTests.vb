@@ -58,12 +58,16 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
-    Public Sub LoadLastWithoutAFileGivesEmpty()
+    Public Sub LoadLastWithoutAFileOrItsProfileGivesEmpty()
         Menu()
         Dim anEmpty As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
         Dim aDataPath As String = UI(Function() g_DataPath)
         Try
             UI(Sub() g_DataPath = anEmpty)
+            Assert.Equal(String.Empty, UI(Function() g_Profile.LoadLast()))
+            ' lastprofile.txt names a profile whose file was deleted.
+            IO.Directory.CreateDirectory(anEmpty)
+            IO.File.WriteAllText(anEmpty & "lastprofile.txt", "Anna" & vbCrLf)
             Assert.Equal(String.Empty, UI(Function() g_Profile.LoadLast()))
         Finally
             UI(Sub() g_DataPath = aDataPath)
