@@ -6,11 +6,12 @@ Public Class WordCloudsTests
         Assert.Equal(7, UI(Function() g_GameId))
         Assert.True(WaitFor(Function() UI(Function() CType(GetField(aForm, "m_LargeLetter"), SpriteClass).m_bVisible)), "no letter was shown")
         Dim aLetter As String = UI(Function() CStr(GetField(aForm, "m_CorrectLetter")))
-        Dim aClouds As List(Of SpriteClass) = UI(Function() CType(GetField(aForm, "m_Clouds"), Collection).Cast(Of SpriteClass)().Where(Function(c) c.m_bVisible).ToList())
+        Dim aAll As List(Of SpriteClass) = UI(Function() CType(GetField(aForm, "m_Clouds"), Collection).Cast(Of SpriteClass)().ToList())
+        Dim aClouds As List(Of SpriteClass) = UI(Function() aAll.Where(Function(c) c.m_bVisible).ToList())
         Dim aRight As SpriteClass = aClouds.First(Function(c) c.m_Text.StartsWith(aLetter))
         Dim aWrong As SpriteClass = aClouds.First(Function(c) Not c.m_Text.StartsWith(aLetter))
         ' The clouds past the set number are not in play and show no word.
-        For Each aCloud As SpriteClass In UI(Function() CType(GetField(aForm, "m_Clouds"), Collection).Cast(Of SpriteClass)().Skip(aClouds.Count).ToList())
+        For Each aCloud As SpriteClass In aAll.Except(aClouds)
             Assert.False(WordIsDrawn(aForm, aCloud), "a cloud not in play shows its word")
         Next
 
