@@ -17,9 +17,11 @@ Module PlaySound
     ''' </summary>
     Public Function PlaySoundAPI(ByVal aName As String, Optional ByVal aHmod As Integer = 0, Optional ByVal aFlags As Integer = SND_ASYNC Or SND_NODEFAULT) As Boolean
         If Not m_Player Is Nothing Then
-            m_Player.Stop()
-            m_Player.Dispose()
+            ' Replaced before it stops, so that a loop of it sees at once that it is to end.
+            Dim aOld As System.Media.SoundPlayer = m_Player
             m_Player = Nothing
+            aOld.Stop()
+            aOld.Dispose()
         End If
         If aName Is Nothing OrElse aName.Length = 0 Then Return True
 
@@ -35,7 +37,16 @@ Module PlaySound
         End Try
 
         If (aFlags And SND_LOOP) <> 0 Then
-            m_Player.PlayLooping()
+            ' Looped here: PlayLooping under Mono loses a Stop that comes before its thread has
+            ' started, and then plays for ever. This loop ends once the player is replaced.
+            Dim aPlayer As System.Media.SoundPlayer = m_Player
+            Dim aLoop As New Threading.Thread(Sub()
+                                                 While aPlayer Is m_Player
+                                                     aPlayer.PlaySync()
+                                                 End While
+                                             End Sub)
+            aLoop.IsBackground = True
+            aLoop.Start()
         ElseIf (aFlags And SND_ASYNC) <> 0 Then
             m_Player.Play()
         Else

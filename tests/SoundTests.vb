@@ -19,14 +19,23 @@ Public Class SoundTests
 
     <Fact>
     Public Sub AWavPlaysWithEveryFlagAndNothingStopsIt()
+        Menu()
         Dim aWav As String = IO.Path.Combine(IO.Path.GetTempPath(), "lam-sound-" & Guid.NewGuid().ToString("N") & ".wav")
         WriteWav(aWav, 300)
-        For Each aFlags As Integer In {2, 8194, 3, 8195, SND_ASYNC Or SND_LOOP Or SND_NODEFAULT}
-            Assert.True(PlaySoundAPI(aWav, 0, aFlags))
-            Assert.Equal(aWav, Playing().SoundLocation)
-        Next
-        Assert.True(PlaySoundAPI(Nothing, 0, 0))
-        Assert.Null(Playing())
+        ' On the program's UI thread, where the games play and stop their sounds.
+        UI(Sub()
+               For Each aFlags As Integer In {2, 8194, 3, 8195, SND_ASYNC Or SND_LOOP Or SND_NODEFAULT}
+                   Assert.True(PlaySoundAPI(aWav, 0, aFlags))
+                   Assert.Equal(aWav, Playing().SoundLocation)
+               Next
+               Assert.True(PlaySoundAPI(Nothing, 0, 0))
+               Assert.Null(Playing())
+           End Sub)
+        ' The loop stopped at once plays no more: on ALSA's null device a loop that goes on keeps
+        ' a processor busy.
+        Dim aStart As TimeSpan = Process.GetCurrentProcess().TotalProcessorTime
+        Threading.Thread.Sleep(1000)
+        Assert.InRange((Process.GetCurrentProcess().TotalProcessorTime - aStart).TotalMilliseconds, 0, 500)
         IO.File.Delete(aWav)
     End Sub
 
