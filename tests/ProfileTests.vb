@@ -123,7 +123,8 @@ Public Class ProfileTests
 
         UI(Sub() aForm.ProfileList.Text = "Bert")
         Post(Sub() CallMethod(aForm.OKPic, "OnClick", EventArgs.Empty))
-        Assert.True(WaitFor(Function() OpenForm(Of ProfileForm)() Is Nothing))
+        ' Closed, and out of its modal loop: the menu takes real clicks again.
+        Assert.True(WaitFor(Function() OpenForm(Of ProfileForm)() Is Nothing AndAlso UI(Function() Not aForm.Modal)))
         Assert.Equal("Bert", UI(Function() g_Profile.m_Name))
         Assert.Equal("Bert", UI(Function() g_Profile.LoadLast()))
 

@@ -83,10 +83,14 @@ Public Module TestSupport
         Return OpenForm(Of T)()
     End Function
 
-    ''' <summary>Closes aForm (as its stop button does) and waits until the menu is back.</summary>
+    ''' <summary>
+    ''' Closes aForm (as its stop button does) and waits until the menu is back: the menu disposes
+    ''' the form once its ShowDialog returns, and the form may still act (play, stop a sound) until
+    ''' then, though it has left OpenForms.
+    ''' </summary>
     Public Sub CloseGame(ByVal aForm As Form)
         UI(Sub() If Not aForm.IsDisposed Then aForm.Close())
-        Assert.True(WaitFor(Function() UI(Function() Application.OpenForms.Count = 1)), "the game did not close")
+        Assert.True(WaitFor(Function() UI(Function() aForm.IsDisposed AndAlso Application.OpenForms.Count = 1)), "the game did not close")
     End Sub
 
     ''' <summary>A click at (aX, aY) as the mouse gives it: move, down, up, click.</summary>
@@ -144,19 +148,28 @@ Public Module TestSupport
         GetType(Control).GetMethod(aMethod, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(aForm, New Object() {anArgs})
     End Sub
 
-    ''' <summary>Closes every open message box and keeps its text, as a user reading it would.</summary>
+    ''' <summary>
+    ''' Closes every open message box and keeps its text, as a user reading it would, once the box
+    ''' has left its modal loop: until then the form under it takes no real click.
+    ''' </summary>
     Private Sub CloseMessageBoxes(ByVal aState As Object)
         Try
+            Dim aClosed As New Dictionary(Of Form, String)
             m_Menu.Invoke(Sub()
                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                   If f.GetType.Name = "MessageBoxForm" AndAlso f.Visible Then
-                                      SyncLock Messages
-                                          Messages.Add(CStr(FindField(f.GetType, "msgbox_text").GetValue(f)))
-                                      End SyncLock
+                                      aClosed(f) = CStr(FindField(f.GetType, "msgbox_text").GetValue(f))
                                       f.Close()
                                   End If
                               Next
                           End Sub)
+            For Each aBox As KeyValuePair(Of Form, String) In aClosed
+                If WaitFor(Function() UI(Function() Not aBox.Key.Modal)) Then
+                    SyncLock Messages
+                        Messages.Add(aBox.Value)
+                    End SyncLock
+                End If
+            Next
         Catch ex As Exception
         End Try
     End Sub
