@@ -149,7 +149,7 @@ Public Class WordList
 	End Sub
 	'--------------------------------------
 	Public Function LoadWordList(ByVal aWordList As String, ByVal aKeepOld As Boolean, ByVal aUseCapital As Boolean) As Boolean
-		Dim myReader As System.IO.StreamReader
+		Dim myReader As System.IO.StreamReader = Nothing
 		Dim wordData As WordDataClass
 		Dim idx As Integer
 		Dim lidx As Integer
@@ -199,6 +199,7 @@ Public Class WordList
 			myReader.Dispose()
 			myReader = Nothing
 		Catch ex As Exception
+			If Not myReader Is Nothing Then myReader.Close()
 			MsgBox("Internal Error. Could not load wordlist. LoadWordList: " & ex.Message, MsgBoxStyle.Critical, g_Title)
 			Return False
 		End Try
@@ -267,6 +268,7 @@ Public Class WordList
 			myWriter = Nothing
 		Catch ex As Exception
 			MsgBox("Internal Error. NewWordList: " & ex.Message, MsgBoxStyle.Critical, g_Title)
+			Return ""
 		End Try
 		Return fileName
 	End Function

@@ -7,7 +7,7 @@ Imports VB = Microsoft.VisualBasic
 Module CommonModule
 
 #Region "DECLARES"
-    Public Declare Function timeGetTime Lib "winmm.dll" () As Long
+    Public Declare Function timeGetTime Lib "winmm.dll" () As Integer
 #End Region 'DECLARES
 
 #Region "CONSTANTS"
@@ -44,26 +44,26 @@ Module CommonModule
     Public Function SetupWordList(ByVal aGameId As Integer, ByRef aWordList As WordList) As Boolean
 
         'Return if no sublist could be loaded
-        If Not aWordList.LoadWordList(g_Profile.m_WordList(g_GameId) & ".dat", False, g_Profile.m_UseCaps(g_GameId)) Then
+        If Not aWordList.LoadWordList(g_Profile.m_WordList(aGameId) & ".dat", False, g_Profile.m_UseCaps(aGameId)) Then
             ' Falls back to the list named in g_SettingsStrings(42) when the profile's own list
             ' fails to load.
-            If Not aWordList.LoadWordList(g_SettingsStrings(42) & ".dat", False, g_Profile.m_UseCaps(g_GameId)) Then
+            If Not aWordList.LoadWordList(g_SettingsStrings(42) & ".dat", False, g_Profile.m_UseCaps(aGameId)) Then
                 MsgBox("Internal Error. SetupWordList: No wordlist could be loaded.", MsgBoxStyle.Critical, g_Title)
                 Return False
             End If
         End If
         'Return if not enough words in wordlist after startletter filtering (if any chosen)
-        If aWordList.FilterStartLetters(g_Profile.m_StartLetter(g_GameId), g_Profile.m_EndLetter(g_GameId)) < g_MinNumWords(g_GameId) Then
+        If aWordList.FilterStartLetters(g_Profile.m_StartLetter(aGameId), g_Profile.m_EndLetter(aGameId)) < g_MinNumWords(aGameId) Then
             MsgBox("Internal Error. SetupWordList: Not enough words after starting letter filter in wordlist: " & aWordList.m_Name, MsgBoxStyle.Critical, g_Title)
             Return False
         End If
         'Return if not enough words in wordlist after wordlen filtering
-        If aWordList.FilterWordLen(g_Profile.m_MaxWordLen(g_GameId)) < g_MinNumWords(g_GameId) Then
+        If aWordList.FilterWordLen(g_Profile.m_MaxWordLen(aGameId)) < g_MinNumWords(aGameId) Then
             MsgBox("Internal Error. SetupWordList: Not enough words after word length filter in wordlist: " & aWordList.m_Name, MsgBoxStyle.Critical, g_Title)
             Return False
         End If
         ' Shuffling comes after both filters, so only the words that survive are reordered.
-        If g_Profile.m_RandomWords(g_GameId) Then
+        If g_Profile.m_RandomWords(aGameId) Then
             aWordList.ShuffleList()
         End If
         If g_Licence.ISDEMO And aWordList.GetList.Count > 10 Then
@@ -224,6 +224,7 @@ Module CommonModule
         For Each letterSprite In aLetterSpriteColl
             letterSprite.m_bUseBorder = True
             letterSprite.m_BorderPen.Color = aColor
+            letterSprite.m_BorderPen.Width = aSize
         Next
     End Sub
 
@@ -231,7 +232,7 @@ Module CommonModule
         Dim letterSprite As SpriteClass
 
         For Each letterSprite In aLetterSpriteColl
-            letterSprite.m_bUseBgColor = True
+            letterSprite.m_bUseBgColor = aUseFlag
             letterSprite.m_BgBrush.Color = aColor
         Next
     End Sub
@@ -348,7 +349,7 @@ Module CommonModule
 
     'Plays letter sound
     Public Sub PlayLetterSound(ByVal aGameId As Integer, Optional ByVal anIsClickSnd As Boolean = False, Optional ByVal anIsSync As Boolean = False)
-        If g_Profile.m_LetterSound(g_GameId) = 0 Then
+        If g_Profile.m_LetterSound(aGameId) = 0 Then
             Return 'No sound selected
         End If
         ' The click sound replaces the random show sound rather than preceding it.
@@ -361,7 +362,7 @@ Module CommonModule
 
     'Plays word sound
     Public Sub PlayWordSound(ByVal aGameId As Integer)
-        If g_Profile.m_WordSound(g_GameId) = 0 Then
+        If g_Profile.m_WordSound(aGameId) = 0 Then
             Return 'No sound selected
         End If
         ' Word sounds are always played synchronously.

@@ -54,7 +54,7 @@ Public Class HelpTextClass
         m_HelpSprite.m_TextRect = New Rectangle(aX, aY, aWidth, aHeight)
 
         ' Help strings are a 1-based Collection, one line of help.txt per game.
-        m_HelpSprite.FitDrawText(g_HelpStrings(g_GameId), aForm)
+        m_HelpSprite.FitDrawText(g_HelpStrings(aGameId), aForm)
         m_HelpSprite.SetTextBackground(Color.White)
         m_HelpSprite.SetTextBorder(Color.Black, 2)
 

@@ -143,7 +143,7 @@ Public Class KeyTable
     Public Sub SetAlfabetBackground(ByVal aUseFlag As Boolean, ByVal aColor As Color)
 
         For Each aSprite As SpriteClass In m_KeySprites
-            aSprite.m_bUseTextBgColor = True
+            aSprite.m_bUseTextBgColor = aUseFlag
             aSprite.m_TextBgBrush.Color = aColor
         Next
 

@@ -114,9 +114,9 @@ Module Language
             g_Title = ""
         End Try
 
-        If g_DataPath.Length <= 0 Then g_DataPath = "USER"
-        If g_Title.Length <= 0 Then g_Title = "LAM"
-        If g_Lang.Length <= 0 Then g_Lang = "swedish"
+        If Len(g_DataPath) <= 0 Then g_DataPath = "USER"
+        If Len(g_Title) <= 0 Then g_Title = "LAM"
+        If Len(g_Lang) <= 0 Then g_Lang = "swedish"
 
         ' "USER" means the Documents folder plus the title. The default title gives
         ' ...\Documents\LAM\.

@@ -71,7 +71,7 @@ Partial Public Class SettingsForm
         For i = 1 To NUM_CHECKS
             aCheck = New SpriteClass
             aCheck.SetDrawText(GetLangString(m_SettingsStrings, i), Me)
-            aCheck.SetDrawTextAlignment(StringAlignment.Center, StringAlignment.Near)
+            aCheck.SetDrawTextAlignment(StringAlignment.Near, StringAlignment.Center)
             aCheck.SetTextBorder(Color.Black, 1)
             aCheck.SetTextBackground(Color.White)
             aCheck.SetBorder(Color.Black, 1)

@@ -166,6 +166,7 @@ Public Class SpriteClass
         Dim bitmap As Bitmap
         Try
             bitmap = New Bitmap(aPath.Replace("\", IO.Path.DirectorySeparatorChar))
+            Load = True
         Catch ex As Exception
             ' On any failure to open the file, a blank 60x60 bitmap with a 1-pixel black
             ' border is used instead. The sprite still gets a frame and a visible outline.
@@ -571,7 +572,7 @@ Public Class SpriteClass
         If m_ImageColl.Count < 1 Then Return Nothing
         Dim aBitmap As Bitmap = m_ImageColl(1)
         If aBitmap Is Nothing Then Return Nothing
-        If aX > aBitmap.Width Or aY > aBitmap.Height Then Return Color.Empty
+        If aX >= aBitmap.Width Or aY >= aBitmap.Height Then Return Color.Empty
         Return aBitmap.GetPixel(aX, aY)
 
     End Function
@@ -628,14 +629,15 @@ Public Class SpriteClass
         ' shows it again only on a hit.
         If m_bIsPopupText Then m_bTextVisible = False ' Reset for new check
 
-        ' If rotated, move aRect back by the rotation offset,
+        ' If rotated, turn aRect back about the pivot that Draw rotates around,
         ' otherwise check against a non-rotated object
         If m_Angle <> 0.0F Then
-            Dim tempMatrix As New Matrix()
-            tempMatrix.Rotate(m_Angle)
-            tempMatrix.Translate(aRect.X, aRect.Y, MatrixOrder.Append)
-            aRect.X -= tempMatrix.OffsetX
-            aRect.Y -= tempMatrix.OffsetY
+            Using tempMatrix As New Matrix()
+                tempMatrix.RotateAt(-m_Angle, New PointF(m_AngleMatrix.OffsetX, m_AngleMatrix.OffsetY))
+                Dim aPoints() As Point = {aRect.Location}
+                tempMatrix.TransformPoints(aPoints)
+                aRect.Location = aPoints(0)
+            End Using
         End If
 
         If m_Rect.IntersectsWith(aRect) Then
@@ -764,9 +766,8 @@ Public Class SpriteClass
     End Sub
 
     Public Sub SetDrawTextAlignment(ByVal horAlign As StringAlignment, ByVal vertAlign As StringAlignment)
-        ' The first argument sets LineAlignment and the second sets Alignment.
-        m_StringFormat.LineAlignment = horAlign
-        m_StringFormat.Alignment = vertAlign
+        m_StringFormat.Alignment = horAlign
+        m_StringFormat.LineAlignment = vertAlign
 
     End Sub
 
@@ -794,9 +795,9 @@ Public Class SpriteClass
         If m_bUseBgColor Then
             If m_bActive Then
                 ' Brushes and pens are checked because CleanUp leaves them as Nothing.
-                If Not m_ActiveBrush Is Nothing Then aGraphics.FillRectangle(m_ActiveBrush, m_Rect)
+                If Not m_ActiveBrush Is Nothing Then aGraphics.FillRectangle(m_ActiveBrush, DrawRect)
             Else
-                If Not m_BgBrush Is Nothing Then aGraphics.FillRectangle(m_BgBrush, m_Rect)
+                If Not m_BgBrush Is Nothing Then aGraphics.FillRectangle(m_BgBrush, DrawRect)
             End If
         End If
 
