@@ -222,7 +222,9 @@ Public Class FirstLetter
         ' Stopping every timer first keeps a tick from the previous round from showing an image or
         ' advancing a reward in the new one.
         StopTimers()
-        ' A reward may still be on screen when Page Down or the Next button starts a round early.
+        ' An image may still be held, and a reward on screen, when Page Down or the Next button
+        ' starts a round early.
+        m_GrabSprite = Nothing
         m_SmileReward.m_bVisible = False
         m_RoseReward.m_bVisible = False
         m_HappyReward.m_bVisible = False
@@ -453,6 +455,7 @@ Public Class FirstLetter
             Case Keys.Escape
                 Close()
             Case Keys.Next
+                m_EndMusic.StopMedia()
                 NewGame()
             Case Keys.Space
                 m_Contacts.NextPoint()

@@ -278,6 +278,7 @@ Public Class FlyingWords
             Case Keys.Escape
                 Me.Close()
             Case Keys.Next
+                m_EndMusic.StopMedia()
                 NewGame()
             Case Keys.Space
                 m_Contacts.NextPoint()

@@ -180,6 +180,7 @@ Public Class FreeWrite
         CleanUpSpriteColl(m_Letters)
         CleanUpSpriteColl(m_Images)
         CleanUpSpriteColl(m_Flowers)
+        m_FunnyLetter.m_bVisible = False
 
         m_StopBtn.m_bVisible = g_Profile.m_StopGamesBtn
         m_NextBtn.m_bVisible = g_Profile.m_StopGamesBtn
@@ -366,6 +367,7 @@ Public Class FreeWrite
             Case Keys.Escape
                 Me.Close()
             Case Keys.Next
+                m_EndMusic.StopMedia()
                 NewGame()
             Case Keys.Back
                 ' Backspace is ignored while a timer animation is running, as with typing and OK.

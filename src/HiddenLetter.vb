@@ -402,7 +402,8 @@ Partial Public Class HiddenLetter
         lPos = Me.ClientRectangle.Width * 0.04
 
         ' Next(1, 5) gives 1 to 4. The upper placements hang a quarter of the rabbit past the side
-        ' edge and rotate it.
+        ' edge and rotate it; the lower ones keep it upright.
+        m_Reward.SetAngle(0, Me)
         Select Case lRnd.Next(1, 5)
             Case 1 'left lower
                 m_Reward.SetPos(lPos, Me.ClientRectangle.Height - m_Reward.m_Rect.Height)

@@ -198,8 +198,11 @@ Public Class MissingLetterForm
             Dim lTmpScO As SpriteClass = m_NormalLetters.Item(I)
             Dim lTmpScF As SpriteClass = m_FunnyLetters.Item(I)
             lTmpScO.m_bVisible = True
+            lTmpScO.m_bActive = False
             lTmpScF.m_bVisible = False
         Next
+        m_NumFunny = 0
+        m_FunnyIndex = 0
     End Sub
 
     Private Sub AddContacts()
@@ -258,6 +261,7 @@ Public Class MissingLetterForm
             Case Keys.Escape
                 Close()
             Case Keys.PageDown
+                m_EndMusic.StopMedia()
                 NewGame()
             Case Keys.Space
                 m_Contacts.NextPoint()

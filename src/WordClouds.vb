@@ -349,7 +349,7 @@ Partial Public Class WordClouds
     Private Sub WordClouds_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Keys.Escape : Me.Close()
-            Case Keys.PageDown : NewGame()
+            Case Keys.PageDown : m_EndMusic.StopMedia() : NewGame()
             ' Space moves the scanning highlight to the next point and Enter clicks the
             ' highlighted one.
             Case Keys.Space : m_Contacts.NextPoint()
@@ -384,6 +384,9 @@ Partial Public Class WordClouds
         If (m_SmallLetter.IsUnder(e.X, e.Y, False) Or m_LargeLetter.IsUnder(e.X, e.Y, False)) Then
             m_SmallLetter.PlaySpeech(False)
         End If
+
+        ' A cloud takes no click until the animation of the last one has ended and hidden it.
+        If (AnimTimer.Enabled) Then Return
 
         For i As Integer = 1 To m_Clouds.Count
             Dim ActCloud As SpriteClass = m_Clouds(i)

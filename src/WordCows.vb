@@ -322,6 +322,7 @@ Public Class WordCows
             Case Keys.Escape
                 Me.Close()
             Case Keys.Next
+                m_EndMusic.StopMedia()
                 NewGame()
             Case Keys.Space
                 m_Contacts.NextPoint()

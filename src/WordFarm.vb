@@ -326,6 +326,7 @@ Public Class WordFarm
                 Me.Close()
 
             Case Keys.PageDown
+                m_EndMusic.StopMedia()
                 NewGame()
 
             Case Keys.Space

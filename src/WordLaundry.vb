@@ -190,6 +190,7 @@ Public Class WordLaundry
 		BirdQuestionTimer.Stop()
 		BirdCorrectTimer.Stop()
 		BirdWrongTimer.Stop()
+		RewardTimer.Stop()
 
 		LetterTimer.Stop()
 	End Sub
@@ -198,6 +199,7 @@ Public Class WordLaundry
 		' Resets the delay that BirdCorrectTimer_Tick lowers on its first tick.
 		BirdCorrectTimer.Interval = 2000
 		SetBirdVisible(True, False, False)
+		m_Reward.m_bVisible = False
 
 		m_WordSprite.CleanUp()
 		m_WordSprite = New SpriteClass
@@ -358,6 +360,7 @@ Public Class WordLaundry
 			Case Keys.Escape
 				Me.Close()
 			Case Keys.Next
+				m_EndMusic.StopMedia()
 				NewGame()
 			Case Keys.Enter, Keys.Return
 				m_Contacts.ClickOnPoint()

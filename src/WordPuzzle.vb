@@ -221,6 +221,8 @@ Public Class WordPuzzle
         ' Stops any pending end sequence, so an old timer cannot start another puzzle or move the
         ' rabbit.
         StopTimers()
+        ' A piece may still be held when the next button or Page Down starts a new puzzle.
+        m_GrabID = -1
 
         m_Image.CleanUp()
         CleanUpSpriteColl(m_PuzzleImages)
@@ -228,7 +230,7 @@ Public Class WordPuzzle
 
         LoadRndFrame()
 
-        '4,6,9
+        '2,4,6,8: an even number, half of the pieces in each row
         m_NumParts = g_Profile.m_GameSettingA(g_GameId)
 
         SetupPuzzlePos()
@@ -499,6 +501,7 @@ Public Class WordPuzzle
                 Close()
 
             Case Keys.PageDown
+                m_EndMusic.StopMedia()
                 NewGame()
 
             Case Keys.Space
@@ -535,7 +538,7 @@ Public Class WordPuzzle
                 If s.IsUnder(e.X, e.Y, False) And s.m_bActive Then
                     m_GrabID = i
                     m_SelectContacts.m_bActive = False
-                    m_PlaceContacts.m_bActive = True
+                    m_PlaceContacts.m_bActive = g_Profile.m_OneContact Or g_Profile.m_TwoContacts
                     Return
                 End If
             Next
@@ -573,7 +576,7 @@ Public Class WordPuzzle
             End If
 
             m_GrabID = -1
-            m_SelectContacts.m_bActive = True
+            m_SelectContacts.m_bActive = g_Profile.m_OneContact Or g_Profile.m_TwoContacts
             m_PlaceContacts.m_bActive = False
 
             ' Checked after every drop. The end sequence starts once no piece is active.

@@ -12,7 +12,15 @@ Public Class FirstLetterTests
         Click(aForm, aItem.m_Rect)
         Click(aForm, aQuadrant)
         Assert.True(UI(Function() Not aItem.m_bActive AndAlso aQuadrant.Contains(aItem.GetMiddleX, aItem.GetMiddleY)), "the item did not stay in its quadrant")
+
+        ' Page Down while the next item is held starts a round that holds nothing (in demo the
+        ' game then ends).
+        Assert.True(WaitFor(Function() UI(Function() aImages.Cast(Of SpriteClass)().Any(Function(s) s.m_bVisible AndAlso s.m_bActive))), "no next item appeared")
+        Click(aForm, UI(Function() aImages.Cast(Of SpriteClass)().First(Function(s) s.m_bVisible AndAlso s.m_bActive)).m_Rect)
+        Assert.NotNull(GetField(aForm, "m_GrabSprite"))
+        Post(Sub() Key(aForm, Keys.PageDown))
         CloseGame(aForm)
+        Assert.Null(GetField(aForm, "m_GrabSprite"))
     End Sub
 
 End Class

@@ -19,7 +19,9 @@ Public Class WordCloudsTests
         Assert.True(WaitFor(Function() UI(Function() Not CType(GetField(aForm, "_AnimTimer"), Timer).Enabled)), "the animation did not end")
         Assert.True(UI(Function() aWrong.m_bVisible), "a wrong cloud was cleared")
         Assert.True(WordIsDrawn(aForm, aWrong), "a wrong cloud lost its word")
+        ' A click on another cloud while the right one's animation plays leaves it to be cleared.
         Click(aForm, aRight.m_Rect)
+        Click(aForm, aWrong.m_Rect)
         Assert.True(WaitFor(Function() UI(Function() Not aRight.m_bVisible)), "the right cloud was not cleared")
         Assert.False(WordIsDrawn(aForm, aRight), "a cleared cloud's word stays on the screen")
         CloseGame(aForm)

@@ -17,7 +17,14 @@ Public Class WordPuzzleTests
         Click(aForm, aFirst.m_Rect)
         Click(aForm, aPlace)
         Assert.True(UI(Function() Not aFirst.m_bActive AndAlso aFirst.m_Rect.Location = aPlace.Location), "a piece on its place did not stay")
+
+        ' Page Down while a piece is held starts a puzzle that holds none (in demo the game then
+        ' ends).
+        Click(aForm, aSecond.m_Rect)
+        Assert.True(CInt(GetField(aForm, "m_GrabID")) > 0, "the piece was not taken")
+        Post(Sub() Key(aForm, Keys.PageDown))
         CloseGame(aForm)
+        Assert.Equal(-1, CInt(GetField(aForm, "m_GrabID")))
     End Sub
 
 End Class
