@@ -45,9 +45,8 @@ Module CommonModule
 
         'Return if no sublist could be loaded
         If Not aWordList.LoadWordList(g_Profile.m_WordList(aGameId) & ".dat", False, g_Profile.m_UseCaps(aGameId)) Then
-            ' Falls back to the list named in g_SettingsStrings(42) when the profile's own list
-            ' fails to load.
-            If Not aWordList.LoadWordList(g_SettingsStrings(42) & ".dat", False, g_Profile.m_UseCaps(aGameId)) Then
+            ' Falls back to the all-words list when the profile's own list fails to load.
+            If Not aWordList.LoadWordList(g_SettingsStrings(SettingsStrings.ALLWORDSLIST) & ".dat", False, g_Profile.m_UseCaps(aGameId)) Then
                 MsgBox("Internal Error. SetupWordList: No wordlist could be loaded.", MsgBoxStyle.Critical, g_Title)
                 Return False
             End If

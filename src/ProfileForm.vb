@@ -3,7 +3,7 @@ Public Class ProfileForm
 
     Private Sub ProfileForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.BackColor = Color.FromArgb(142, 207, 245)
-        Me.Text = GetLangString(g_ProfileStrings, 1)
+        Me.Text = GetLangString(g_ProfileStrings, ProfileStrings.TITLE)
         SetToolTips()
         LoadProfileList()
     End Sub
@@ -37,9 +37,9 @@ Public Class ProfileForm
             Exit Sub
         End If
 
-        n = InputBox(GetLangString(g_ProfileStrings, 2), GetLangString(g_ProfileStrings, 1))
+        n = InputBox(GetLangString(g_ProfileStrings, ProfileStrings.NEWNAME), GetLangString(g_ProfileStrings, ProfileStrings.TITLE))
         If CheckCharacterInput(n, l) = False Then
-            MsgBox(GetLangString(g_ProfileStrings, 9), MsgBoxStyle.Exclamation, g_Title)
+            MsgBox(GetLangString(g_ProfileStrings, ProfileStrings.PRO_STR_ILLEGAL), MsgBoxStyle.Exclamation, g_Title)
             inEvent = False
             Exit Sub
         End If
@@ -53,7 +53,7 @@ Public Class ProfileForm
         fi = New IO.FileInfo(g_DataPath & n & ".pro")
         ' An existing file is never overwritten; the user is warned instead.
         If fi.Exists = True Then
-            MsgBox(GetLangString(g_ProfileStrings, 8), MsgBoxStyle.Exclamation, g_Title)
+            MsgBox(GetLangString(g_ProfileStrings, ProfileStrings.PRO_STR_EXISTS), MsgBoxStyle.Exclamation, g_Title)
             inEvent = False
             Exit Sub
         End If
@@ -74,9 +74,9 @@ Public Class ProfileForm
         If Len(ProfileList.Text) = 0 Then Exit Sub
         ' The title-named profile and the three language-string profiles can never be deleted.
         If ProfileList.Text = g_Title Then Exit Sub
-        If ProfileList.Text = GetLangString(g_ProfileStrings, 10) Then Exit Sub
-        If ProfileList.Text = GetLangString(g_ProfileStrings, 11) Then Exit Sub
-        If ProfileList.Text = GetLangString(g_ProfileStrings, 12) Then Exit Sub
+        If ProfileList.Text = GetLangString(g_ProfileStrings, ProfileStrings.EASY) Then Exit Sub
+        If ProfileList.Text = GetLangString(g_ProfileStrings, ProfileStrings.MEDIUM) Then Exit Sub
+        If ProfileList.Text = GetLangString(g_ProfileStrings, ProfileStrings.HARD) Then Exit Sub
 
         '// Added to allow program to exit cleanly for too many requests
         inEvent = True
@@ -119,9 +119,9 @@ Public Class ProfileForm
     End Sub
 
     Private Sub SetToolTips()
-        ToolTip1.SetToolTip(AddPic, GetLangString(g_ProfileStrings, 2))
-        ToolTip1.SetToolTip(DelPic, GetLangString(g_ProfileStrings, 3))
-        ToolTip1.SetToolTip(StopPic, GetLangString(g_ProfileStrings, 5))
-        ToolTip1.SetToolTip(OKPic, GetLangString(g_ProfileStrings, 4))
+        ToolTip1.SetToolTip(AddPic, GetLangString(g_ProfileStrings, ProfileStrings.NEWNAME))
+        ToolTip1.SetToolTip(DelPic, GetLangString(g_ProfileStrings, ProfileStrings.PRO_STR_DEL))
+        ToolTip1.SetToolTip(StopPic, GetLangString(g_ProfileStrings, ProfileStrings.PRO_STR_CANCEL))
+        ToolTip1.SetToolTip(OKPic, GetLangString(g_ProfileStrings, ProfileStrings.PRO_STR_OK))
     End Sub
 End Class

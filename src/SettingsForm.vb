@@ -97,9 +97,9 @@ Partial Public Class SettingsForm
         aSprite = m_CheckColl.Item(GAMEC)
         aSprite.SetExternalImages(m_NextBtn, True)
 
-        VersionLabel.Text = GetLangString(m_SettingsStrings, 47) & " 1.1"
-        ManualLink.Text = GetLangString(m_SettingsStrings, 48)
-        HintsLabel.Text = GetLangString(m_SettingsStrings, 49)
+        VersionLabel.Text = GetLangString(m_SettingsStrings, SettingsStrings.VERSION) & " " & VERSION
+        ManualLink.Text = GetLangString(m_SettingsStrings, SettingsStrings.MANUAL)
+        HintsLabel.Text = GetLangString(m_SettingsStrings, SettingsStrings.HINTS)
 
         SetupForm()
         SetActiveGame(0)
@@ -223,14 +223,14 @@ Partial Public Class SettingsForm
             If i = 18 Then aSprite.SetFrame(g_Profile.m_StopMenuBtn + 1, True)
             If i = 19 Then aSprite.SetFrame(g_Profile.m_TwoContacts + 1, True)
             If i = 20 Then aSprite.SetFrame(g_Profile.m_OneContact + 1, True)
-            If i = 21 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, 21) & " " & g_Profile.m_ContactTime, Me)
+            If i = 21 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, SettingsStrings.CONTACTTIME) & " " & g_Profile.m_ContactTime, Me)
             If i = 17 Then aSprite.SetFrame(g_Profile.m_AlwaysHelp + 1, True)
             If i = 22 Then aSprite.SetFrame(g_Profile.m_ExtraCursor + 1, True)
 
-            If i = 1 Then aSprite.m_Text = GetLangString(m_SettingsStrings, 1) & " " & g_Profile.m_WordList(m_SelGame)
-            If i = 2 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, 2) & " " & g_Profile.m_MaxWordLen(m_SelGame), Me)
-            If i = 3 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, 3) & " " & g_Profile.m_StartLetter(m_SelGame), Me)
-            If i = 4 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, 4) & " " & g_Profile.m_EndLetter(m_SelGame), Me)
+            If i = 1 Then aSprite.m_Text = GetLangString(m_SettingsStrings, SettingsStrings.WORDLIST) & " " & g_Profile.m_WordList(m_SelGame)
+            If i = 2 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, SettingsStrings.MAXWORDLEN) & " " & g_Profile.m_MaxWordLen(m_SelGame), Me)
+            If i = 3 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, SettingsStrings.STARTLETTER) & " " & g_Profile.m_StartLetter(m_SelGame), Me)
+            If i = 4 Then aSprite.SetDrawText(GetLangString(m_SettingsStrings, SettingsStrings.ENDLETTER) & " " & g_Profile.m_EndLetter(m_SelGame), Me)
             If i = 5 Then aSprite.SetFrame(g_Profile.m_RandomWords(m_SelGame) + 1, True)
             If i = 6 Then aSprite.SetFrame(g_Profile.m_UseCaps(m_SelGame) + 1, True)
 
@@ -267,35 +267,35 @@ Partial Public Class SettingsForm
                 ' A frame setting of -1 leaves the frame unchanged, because GAMEA opens a number
                 ' list rather than toggling. Boxes B and D pass their stored value so the check
                 ' state is drawn.
-                SetCheckBox(GAMEA, -1, GAMEA, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEA, -1, SettingsStrings.PERCVISIBLE, g_Profile.m_GameSettingA(m_SelGame))
             Case 2 'game 3
-                SetCheckBox(GAMEA, -1, GAMEB, g_Profile.m_GameSettingA(m_SelGame))
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), 27, "")
+                SetCheckBox(GAMEA, -1, SettingsStrings.NUMPIECES, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.LETTERIMAGES, "")
             Case 3 'game 4
-                SetCheckBox(GAMEA, -1, 28, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEA, -1, SettingsStrings.LETTERSHIDDEN, g_Profile.m_GameSettingA(m_SelGame))
             Case 4 'game 5
             Case 5 'game 6
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), 27, "")
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.LETTERIMAGES, "")
             Case 6 ' order a letter
-                SetCheckBox(GAMEA, -1, GAMEB, g_Profile.m_GameSettingA(m_SelGame))
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), GAMEC, "")
-                SetCheckBox(GAMEC, -1, 37, g_Profile.m_GameSettingC(m_SelGame))
-                SetCheckBox(GAMED, g_Profile.m_GameSettingD(m_SelGame), GAMED, "")
+                SetCheckBox(GAMEA, -1, SettingsStrings.NUMPIECES, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.MIXEDCAP, "")
+                SetCheckBox(GAMEC, -1, SettingsStrings.SHOWTIME, g_Profile.m_GameSettingC(m_SelGame))
+                SetCheckBox(GAMED, g_Profile.m_GameSettingD(m_SelGame), SettingsStrings.ANIMALCARDS, "")
             Case 7
-                SetCheckBox(GAMEA, -1, 29, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEA, -1, SettingsStrings.NUMCLOUDS, g_Profile.m_GameSettingA(m_SelGame))
             Case 8
-                SetCheckBox(GAMEA, -1, 30, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEA, -1, SettingsStrings.NUMCOWS, g_Profile.m_GameSettingA(m_SelGame))
             Case 9
-                SetCheckBox(GAMEA, -1, 31, g_Profile.m_GameSettingA(m_SelGame))
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), 32, "")
+                SetCheckBox(GAMEA, -1, SettingsStrings.TRAINSPEED, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.TRAININTROSND, "")
             Case 10 'game
-                SetCheckBox(GAMEA, -1, GAMEA, g_Profile.m_GameSettingA(m_SelGame))
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), 33, "")
-                SetCheckBox(GAMED, g_Profile.m_GameSettingD(m_SelGame), 34, "")
+                SetCheckBox(GAMEA, -1, SettingsStrings.PERCVISIBLE, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.OPENHATCH, "")
+                SetCheckBox(GAMED, g_Profile.m_GameSettingD(m_SelGame), SettingsStrings.GUESSIMAGE, "")
             Case 11 'game
-                SetCheckBox(GAMEA, -1, 35, g_Profile.m_GameSettingA(m_SelGame))
-                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), 36, "")
-                SetCheckBox(GAMEC, -1, 37, g_Profile.m_GameSettingC(m_SelGame))
+                SetCheckBox(GAMEA, -1, SettingsStrings.NUMHEAPS, g_Profile.m_GameSettingA(m_SelGame))
+                SetCheckBox(GAMEB, g_Profile.m_GameSettingB(m_SelGame), SettingsStrings.SAYBEEWORD, "")
+                SetCheckBox(GAMEC, -1, SettingsStrings.SHOWTIME, g_Profile.m_GameSettingC(m_SelGame))
             Case 12 'game
 
         End Select
@@ -430,9 +430,9 @@ Partial Public Class SettingsForm
         End If
 
         If m_ResetBtn.IsUnder((e.X), (e.Y), False) Then
-            ' Profiles named by profile strings 10 to 12 are reloaded from the language's profiles
-            ' folder. Any other profile is reset with SetDefault.
-            If g_Profile.m_Name = g_ProfileStrings.Item(10) Or g_Profile.m_Name = g_ProfileStrings.Item(11) Or g_Profile.m_Name = g_ProfileStrings.Item(12) Then
+            ' The easy, medium and hard profiles are reloaded from the language's profiles folder.
+            ' Any other profile is reset with SetDefault.
+            If g_Profile.m_Name = g_ProfileStrings.Item(ProfileStrings.EASY) Or g_Profile.m_Name = g_ProfileStrings.Item(ProfileStrings.MEDIUM) Or g_Profile.m_Name = g_ProfileStrings.Item(ProfileStrings.HARD) Then
                 aProfileName = AppPath() & "\profiles\" & g_Lang & "\" & g_Profile.m_Name & ".pro"
                 g_Profile.Load((aProfileName))
             Else
@@ -466,7 +466,7 @@ Partial Public Class SettingsForm
                 If i = 1 Then SelectWordList()
                 ' The profile value is passed ByRef, so the chosen number is written back to that
                 ' entry. Cancelling leaves it unchanged.
-                If i = 2 Then SelectNumFromList(1, 12, 1, g_Profile.m_MaxWordLen(m_SelGame), 2)
+                If i = 2 Then SelectNumFromList(1, 12, 1, g_Profile.m_MaxWordLen(m_SelGame), SettingsStrings.MAXWORDLEN)
                 If i = 3 Then SelectFirstLetter()
                 If i = 4 Then SelectEndLetter()
                 If i = 5 Then g_Profile.m_RandomWords(m_SelGame) = aCheck.GetFrame - 1
@@ -486,7 +486,7 @@ Partial Public Class SettingsForm
                 If i = 16 Then g_Profile.m_StopGamesBtn = (aCheck.GetFrame - 1)
                 If i = 18 Then g_Profile.m_StopMenuBtn = aCheck.GetFrame - 1
                 If i = 19 Then g_Profile.m_TwoContacts = aCheck.GetFrame - 1
-                If i = 21 Then SelectNumFromList(1, 10, 1, g_Profile.m_ContactTime, 21)
+                If i = 21 Then SelectNumFromList(1, 10, 1, g_Profile.m_ContactTime, SettingsStrings.CONTACTTIME)
                 If i = 17 Then g_Profile.m_AlwaysHelp = aCheck.GetFrame - 1
                 If i = 22 Then g_Profile.m_ExtraCursor = aCheck.GetFrame - 1
                 If i = 20 Then
@@ -509,35 +509,35 @@ Partial Public Class SettingsForm
                     Case 0 'all games
                         SetForAllGames()
                     Case 1 'game 2
-                        If i = GAMEA Then SelectNumFromList(10, 100, 10, g_Profile.m_GameSettingA(m_SelGame), GAMEA)
+                        If i = GAMEA Then SelectNumFromList(10, 100, 10, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.PERCVISIBLE)
                     Case 2 'game 3
-                        If i = GAMEA Then SelectNumFromList(2, 8, 2, g_Profile.m_GameSettingA(m_SelGame), GAMEB)
+                        If i = GAMEA Then SelectNumFromList(2, 8, 2, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.NUMPIECES)
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = aCheck.GetFrame - 1
                     Case 3 'game 4
-                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), 28)
+                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.LETTERSHIDDEN)
                     Case 4 'game 5
                     Case 5 'game 6
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = aCheck.GetFrame - 1
                     Case 6 'order a letter
-                        If i = GAMEA Then SelectNumFromList(4, 20, 4, g_Profile.m_GameSettingA(m_SelGame), GAMEB)
+                        If i = GAMEA Then SelectNumFromList(4, 20, 4, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.NUMPIECES)
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = aCheck.GetFrame - 1
-                        If i = GAMEC Then SelectNumFromList(1, 6, 1, g_Profile.m_GameSettingC(m_SelGame), 37)
+                        If i = GAMEC Then SelectNumFromList(1, 6, 1, g_Profile.m_GameSettingC(m_SelGame), SettingsStrings.SHOWTIME)
                         If i = GAMED Then g_Profile.m_GameSettingD(m_SelGame) = aCheck.GetFrame - 1
                     Case 7
-                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), 29)
+                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.NUMCLOUDS)
                     Case 8
-                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), 30)
+                        If i = GAMEA Then SelectNumFromList(2, 6, 2, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.NUMCOWS)
                     Case 9
-                        If i = GAMEA Then SelectNumFromList(10, 120, 10, g_Profile.m_GameSettingA(m_SelGame), 31)
+                        If i = GAMEA Then SelectNumFromList(10, 120, 10, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.TRAINSPEED)
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = aCheck.GetFrame - 1
                     Case 10 'game in alfa table
-                        If i = GAMEA Then SelectNumFromList(10, 100, 10, g_Profile.m_GameSettingA(m_SelGame), GAMEA)
+                        If i = GAMEA Then SelectNumFromList(10, 100, 10, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.PERCVISIBLE)
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = (aCheck.GetFrame - 1)
                         If i = GAMED Then g_Profile.m_GameSettingD(m_SelGame) = (aCheck.GetFrame - 1)
                     Case 11 'game in fill gap
-                        If i = GAMEA Then SelectNumFromList(3, 6, 1, g_Profile.m_GameSettingA(m_SelGame), 35)
+                        If i = GAMEA Then SelectNumFromList(3, 6, 1, g_Profile.m_GameSettingA(m_SelGame), SettingsStrings.NUMHEAPS)
                         If i = GAMEB Then g_Profile.m_GameSettingB(m_SelGame) = (aCheck.GetFrame - 1)
-                        If i = GAMEC Then SelectNumFromList(1, 5, 1, g_Profile.m_GameSettingC(m_SelGame), 37)
+                        If i = GAMEC Then SelectNumFromList(1, 5, 1, g_Profile.m_GameSettingC(m_SelGame), SettingsStrings.SHOWTIME)
 
                 End Select
 
@@ -556,7 +556,7 @@ Partial Public Class SettingsForm
         Dim aWordList As String
         Dim aDirInfo As New System.IO.DirectoryInfo(AppPath() & "\wordlists\" & g_Lang & "\")
 
-        SettingsListForm.Text = GetLangString(m_SettingsStrings, 1)
+        SettingsListForm.Text = GetLangString(m_SettingsStrings, SettingsStrings.WORDLIST)
 
         SettingsListForm.SettingsListBox.Items.Clear()
         Dim afData() As System.IO.FileInfo = aDirInfo.GetFiles
@@ -583,7 +583,7 @@ Partial Public Class SettingsForm
 
         aIndex = GetAlfaIndex(aLetter)
 
-        SettingsListForm.Text = GetLangString(m_SettingsStrings, 3)
+        SettingsListForm.Text = GetLangString(m_SettingsStrings, SettingsStrings.STARTLETTER)
         SettingsListForm.SettingsListBox.Items.Clear()
 
         For i = 1 To aIndex - 1
@@ -603,7 +603,7 @@ Partial Public Class SettingsForm
 
         aIndex = GetAlfaIndex(aLetter)
 
-        SettingsListForm.Text = GetLangString(m_SettingsStrings, 4)
+        SettingsListForm.Text = GetLangString(m_SettingsStrings, SettingsStrings.ENDLETTER)
         SettingsListForm.SettingsListBox.Items.Clear()
 
         For i = aIndex + 1 To g_Alfabet.Count
