@@ -340,9 +340,9 @@ Module CommonModule
         ' Picks one of sfx\show\0.wav to 5.wav.
         num = lRand.Next(0, 6)
         If anSync Then
-            PlaySound.PlaySoundAPI("sfx\show\" & num & ".wav", 0, 2)
+            PlaySound.PlaySoundAPI("sfx\show\" & num & ".wav", 0, PlaySound.SND_NODEFAULT)
         Else
-            PlaySound.PlaySoundAPI("sfx\show\" & num & ".wav", 0, 3)
+            PlaySound.PlaySoundAPI("sfx\show\" & num & ".wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
         End If
     End Sub 'PlayRndSound
 
@@ -353,7 +353,7 @@ Module CommonModule
         End If
         ' The click sound replaces the random show sound rather than preceding it.
         If anIsClickSnd Then 'A simple BTN click sound
-            PlaySound.PlaySoundAPI("sfx\click.wav", 0, 2)
+            PlaySound.PlaySoundAPI("sfx\click.wav", 0, PlaySound.SND_NODEFAULT)
             Exit Sub
         End If
         PlayRndShowSnd(anIsSync)

@@ -516,7 +516,7 @@ Public Class FirstLetter
                 If sprite.IsUnder(e.X, e.Y, False) Then
                     If m_GrabSprite.m_ID = sprite.m_ID And m_GrabSprite.m_bActive Then
                         s = "sfx\correct.wav"
-                        PlaySound.PlaySoundAPI(s, 0, 3)
+                        PlaySound.PlaySoundAPI(s, 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                         m_GrabSprite.m_bActive = False
                         m_GrabSprite.PlaceInRect(sprite.m_Rect, 0, False)
                         m_GrabSprite.m_bUseBgColor = False
@@ -536,7 +536,7 @@ Public Class FirstLetter
                         m_GrabSprite.m_Rect.X = (Me.ClientRectangle.Width / 2) - (m_GrabSprite.m_Rect.Width / 2)
                         m_GrabSprite.m_Rect.Y = (Me.ClientRectangle.Height / 2) - (m_GrabSprite.m_Rect.Height / 2)
                         s = "sfx\wrong.wav"
-                        PlaySound.PlaySoundAPI(s, 0, 3)
+                        PlaySound.PlaySoundAPI(s, 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                     End If
                     AddContacts()
                     m_GrabSprite = Nothing

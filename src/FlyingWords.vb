@@ -308,10 +308,10 @@ Public Class FlyingWords
                     ' AnimalTimer_Tick read the heap back through it.
                     m_HeapClickIndex = i        'Saves the global Index of clicked Heap.
                     If Not HeapSprite.m_bActive Then
-                        PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, 3)   'Already correct heapsprite.
+                        PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)   'Already correct heapsprite.
                         Exit For
                     ElseIf (HeapSprite.m_ID = 1) And HeapSprite.m_bActive Then
-                        If g_Profile.m_WordSound(g_GameId) <> 0 Then PlaySound.PlaySoundAPI("sfx\correct.wav", 0, 2)
+                        If g_Profile.m_WordSound(g_GameId) <> 0 Then PlaySound.PlaySoundAPI("sfx\correct.wav", 0, PlaySound.SND_NODEFAULT)
                         If g_Profile.m_WordSpeech(g_GameId) <> 0 Then HeapSprite.PlaySpeech(True)
                         HeapSprite.m_bActive = False
                         Dim Rnd As New System.Random(DateTime.Now.Millisecond)
@@ -324,7 +324,7 @@ Public Class FlyingWords
                         m_Contacts.m_bActive = False
                         FlowerTimer.Start()
                     Else
-                        PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, 3)
+                        PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                         HeapSprite.SetFrame(5)          'Start Animal animation.
                         m_Contacts.m_bActive = False
                         AnimalTimer.Start()
@@ -433,7 +433,7 @@ Public Class FlyingWords
             If (g_Profile.m_GameSettingB(g_GameId) <> 0) Then           'audio A option.
                 BeeSprite.PlaySpeech(False)
             Else
-                PlaySound.PlaySoundAPI("sfx\bee.wav", 0, 3)
+                PlaySound.PlaySoundAPI("sfx\bee.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
             End If
             m_NextFlightTime = timeGetTime() + g_Profile.m_GameSettingC(g_GameId) * 1000            'Timer option.
         Else
@@ -453,7 +453,7 @@ Public Class FlyingWords
         FlowerTimer.Stop()
         Dim HeapSprite As SpriteClass = CType(m_HeapColl(m_HeapClickIndex), SpriteClass)
         Dim FrameIndex As Integer = HeapSprite.GetFrame()
-        If (FrameIndex = 23 Or FrameIndex = 31 Or FrameIndex = 39) Then PlaySound.PlaySoundAPI("sfx\flowergrow.wav", 0, 3)
+        If (FrameIndex = 23 Or FrameIndex = 31 Or FrameIndex = 39) Then PlaySound.PlaySoundAPI("sfx\flowergrow.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
         HeapSprite.NextFrame(False, True)               'Continue with next image.
         FrameIndex = HeapSprite.GetFrame()
         ' Each flower sequence ends seven frames after its start: 23 to 30, 31 to 38 and 39 to 46.
@@ -474,7 +474,7 @@ Public Class FlyingWords
     Private Sub AnimalTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AnimalTimer.Tick
         AnimalTimer.Stop()
         Dim HeapSprite As SpriteClass = CType(m_HeapColl(m_HeapClickIndex), SpriteClass)
-        If HeapSprite.GetFrame() = 12 Then PlaySound.PlaySoundAPI("sfx\mole.wav", 0, 3)
+        If HeapSprite.GetFrame() = 12 Then PlaySound.PlaySoundAPI("sfx\mole.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
         HeapSprite.NextFrame(False, True)               'Continue with next image.
         ' The mole sequence runs from frame 5 to 22. Back at frame 5 the heap stays active, so the
         ' player can try again.

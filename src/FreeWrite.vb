@@ -313,7 +313,7 @@ Public Class FreeWrite
                 Refresh()
                 If g_Profile.m_WordSound(g_GameId) Then PlayWordSound(g_GameId)
                 If g_Profile.m_WordSpeech(g_GameId) Then
-                    PlaySoundAPI(m_SpeechPath & myWordData.sound, 0, 3)
+                    PlaySoundAPI(m_SpeechPath & myWordData.sound, 0, SND_ASYNC Or SND_NODEFAULT)
                 End If
                 Exit For
             End If
@@ -334,7 +334,7 @@ Public Class FreeWrite
         aSprite.PlaceInRect(myRect, 0, True)
         m_Flowers.Add(aSprite)
 
-        PlaySoundAPI("sfx\correct.wav", 0, 3)
+        PlaySoundAPI("sfx\correct.wav", 0, SND_ASYNC Or SND_NODEFAULT)
     End Sub
     Private Sub OKPress()
         ' Presses are ignored during the letter animation and the end-of-round wait. This keeps
@@ -342,7 +342,7 @@ Public Class FreeWrite
         If LetterTimer.Enabled = True Or NewGameTimer.Enabled = True Then Exit Sub
 
         If m_Letters.Count = 0 Then
-            PlaySoundAPI("sfx\wrong.wav", 0, 3)
+            PlaySoundAPI("sfx\wrong.wav", 0, SND_ASYNC Or SND_NODEFAULT)
             Exit Sub
         End If
 
@@ -397,7 +397,7 @@ Public Class FreeWrite
         If c = " " Or c = "" Then Exit Sub
         If LetterTimer.Enabled = True Or NewGameTimer.Enabled Then Exit Sub
 
-        If AddLetter(c) = False Then PlaySoundAPI("sfx\wrong.wav", 0, 3)
+        If AddLetter(c) = False Then PlaySoundAPI("sfx\wrong.wav", 0, SND_ASYNC Or SND_NODEFAULT)
         Refresh()
     End Sub
     Private Sub FreeWrite_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseClick

@@ -621,10 +621,10 @@ Partial Public Class HiddenLetter
                         ShowReward()
                         Exit For
                     Else
-                        PlaySound.PlaySoundAPI("sfx\correct.wav", 0, 3)
+                        PlaySound.PlaySoundAPI("sfx\correct.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                     End If
                 Else
-                    PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, 3)
+                    PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                 End If
             End If
             lSprite.m_bActive = False
@@ -643,7 +643,7 @@ Partial Public Class HiddenLetter
 
             If m_Reward.GetFrame = 1 Then
                 ' The sound plays only on the first frame, picked from rabbit1 to rabbit4.
-                PlaySound.PlaySoundAPI("sfx\rabbit" & lRnd.Next(1, 5).ToString & ".wav", 0, 3)
+                PlaySound.PlaySoundAPI("sfx\rabbit" & lRnd.Next(1, 5).ToString & ".wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
             End If
         End If
 

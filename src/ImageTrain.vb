@@ -298,7 +298,7 @@ Public Class ImageTrain
                 ls = CType(m_Letters.Item(m_LetterIndex), SpriteClass)
                 If UCase(s.m_Text) = UCase(ls.m_Text) Then
                     If g_Profile.m_LetterSound(g_GameId) <> 0 Then
-                        PlaySoundAPI("sfx\correct.wav", 0, 2)
+                        PlaySoundAPI("sfx\correct.wav", 0, SND_NODEFAULT)
                     End If
                     If g_Profile.m_LetterSpeech(g_GameId) <> 0 Then
                         s.PlaySpeech(False)
@@ -317,7 +317,7 @@ Public Class ImageTrain
                     End If
                     Me.Refresh()
                 Else
-                    PlaySoundAPI("sfx\wrong.wav", 0, 3)
+                    PlaySoundAPI("sfx\wrong.wav", 0, SND_ASYNC Or SND_NODEFAULT)
                 End If
 
                 Exit For
@@ -328,7 +328,7 @@ Public Class ImageTrain
             m_Image.PlaySpeech(False)
         End If
         If m_Train.IsUnder(e.X, e.Y, False) Then
-            PlaySoundAPI("sfx\trainwhistle.wav", 0, 3)
+            PlaySoundAPI("sfx\trainwhistle.wav", 0, SND_ASYNC Or SND_NODEFAULT)
         End If
 
     End Sub
@@ -426,7 +426,7 @@ Public Class ImageTrain
         ' With the obstacle's left at 600 and width 90, that is when the right edge passes 630.
         If m_Train.m_Rect.Right > m_Obstacle.m_Rect.Left + m_Obstacle.m_Rect.Width / 3 Then
             TrainMoveTimer.Stop()
-            PlaySoundAPI("sfx\collision.wav", 0, 3)
+            PlaySoundAPI("sfx\collision.wav", 0, SND_ASYNC Or SND_NODEFAULT)
             m_TrainWreck.m_Rect.X = m_Train.m_Rect.X
             m_TrainWreck.m_bVisible = True
             m_Train.m_bVisible = False
@@ -479,11 +479,11 @@ Public Class ImageTrain
                     s.m_bVisible = False
                 End If
             Next
-            PlaySoundAPI("sfx\trainwhistle.wav", 0, 3)
+            PlaySoundAPI("sfx\trainwhistle.wav", 0, SND_ASYNC Or SND_NODEFAULT)
             Me.Refresh()
         ElseIf m_DoneEvent = 3 Then
             If g_Profile.m_EndMusic(g_GameId) Then
-                PlaySoundAPI("sfx\train.wav", 0, 11)
+                PlaySoundAPI("sfx\train.wav", 0, SND_ASYNC Or SND_LOOP Or SND_NODEFAULT)
             End If
             m_Train.m_XMov = m_TrainSpeed * 2
             DoneTimer.Interval = 250

@@ -285,7 +285,7 @@ Public Class MissingLetterForm
             End If
             Refresh()
         Else
-            PlaySoundAPI("sfx\wrong.wav", 0, 3)
+            PlaySoundAPI("sfx\wrong.wav", 0, SND_ASYNC Or SND_NODEFAULT)
         End If
     End Sub
 

@@ -849,9 +849,9 @@ Public Class SpriteClass
 
     Public Sub PlaySpeech(Optional ByVal aIsSync As Boolean = False)
         If aIsSync Then
-            PlaySound.PlaySoundAPI(m_Speech, 0, 8194)
+            PlaySound.PlaySoundAPI(m_Speech, 0, PlaySound.SND_NODEFAULT Or PlaySound.SND_NOWAIT)
         Else
-            PlaySound.PlaySoundAPI(m_Speech, 0, 8195)
+            PlaySound.PlaySoundAPI(m_Speech, 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT Or PlaySound.SND_NOWAIT)
         End If
     End Sub
 

@@ -393,7 +393,7 @@ Partial Public Class WordClouds
             If (ActCloud.IsUnder(e.X, e.Y, False)) Then
                 If (ActCloud.m_Text.StartsWith(m_CorrectLetter)) Then
                     If (g_Profile.m_WordSound(g_GameId)) Then
-                        PlaySoundAPI("sfx\correct.wav", 0, 2)
+                        PlaySoundAPI("sfx\correct.wav", 0, SND_NODEFAULT)
                     End If
 
                     If (g_Profile.m_WordSpeech(g_GameId)) Then
@@ -406,7 +406,7 @@ Partial Public Class WordClouds
                     ' leaves it on screen.
                     m_HideId = i
                 Else
-                    PlaySoundAPI("sfx\wrong.wav", 0, 3)
+                    PlaySoundAPI("sfx\wrong.wav", 0, SND_ASYNC Or SND_NODEFAULT)
                     ActCloud.SetFontColor(Color.Red)
 
                     LoadAnimation(False)

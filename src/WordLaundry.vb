@@ -410,7 +410,7 @@ Public Class WordLaundry
 				BirdCorrectTimer.Start()
 			End If
 		Else
-			PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, 3)
+			PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
 			SetBirdVisible(False, False, True)
 
 			BirdWrongTimer.Start()
@@ -572,7 +572,7 @@ Public Class WordLaundry
 		' Frame 1 marks the first tick only because SetBirdVisible rewinds every bird to frame 1.
 		If m_BirdCorrect.GetFrame() = 1 Then
 			ShowWord()
-			PlaySound.PlaySoundAPI("sfx\bird.wav", 0, 3)
+			PlaySound.PlaySoundAPI("sfx\bird.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
 			' The first tick comes after the 2000 ms that NewGame sets, so the finished word is
 			' held before the word is shown. After that, the correct bird animates at the question
 			' bird's pace.
@@ -603,7 +603,7 @@ Public Class WordLaundry
 		t = m_Reward.GetFrame()
 		' These frame numbers belong to the 15-frame reward sequence and must change with it.
 		If t = 1 Or t = 8 Or t = 10 Or t = 14 Then
-			PlaySound.PlaySoundAPI("sfx\move.wav", 0, 3)
+			PlaySound.PlaySoundAPI("sfx\move.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
 		End If
 
 		If Not m_Reward.NextFrame(False, True) Then

@@ -559,7 +559,7 @@ Public Class WordPuzzle
             ' a miss always counts as a wrong drop. The piece must land in the same drop area it
             ' was cut from.
             If target = aPart.m_ID Then
-                PlaySound.PlaySoundAPI("sfx\correct.wav", 0, 3)
+                PlaySound.PlaySoundAPI("sfx\correct.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
 
                 aPart.m_bActive = False
                 ' TempRect still holds the matched drop area here because the search loop exits as
@@ -571,7 +571,7 @@ Public Class WordPuzzle
                 ' drops out of scanning.
                 Call AddContacts()
             Else
-                PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, 3)
+                PlaySound.PlaySoundAPI("sfx\wrong.wav", 0, PlaySound.SND_ASYNC Or PlaySound.SND_NODEFAULT)
                 aPart.SetPos(aPart.m_HitX, aPart.m_HitY)
             End If
 

@@ -24,7 +24,7 @@ Public Class SoundTests
         WriteWav(aWav, 300)
         ' On the program's UI thread, where the games play and stop their sounds.
         UI(Sub()
-               For Each aFlags As Integer In {2, 8194, 3, 8195, SND_ASYNC Or SND_LOOP Or SND_NODEFAULT}
+               For Each aFlags As Integer In {SND_NODEFAULT, SND_NODEFAULT Or SND_NOWAIT, SND_ASYNC Or SND_NODEFAULT, SND_ASYNC Or SND_NODEFAULT Or SND_NOWAIT, SND_ASYNC Or SND_LOOP Or SND_NODEFAULT}
                    Assert.True(PlaySoundAPI(aWav, 0, aFlags))
                    Assert.Equal(aWav, Playing().SoundLocation)
                Next
@@ -41,8 +41,8 @@ Public Class SoundTests
 
     <Fact>
     Public Sub AMissingFilePlaysNothingAndReturns()
-        Assert.False(PlaySoundAPI("sfx\no-such-sound.wav", 0, 2))
-        Assert.False(PlaySoundAPI("sfx\no-such-sound.wav", 0, 3))
+        Assert.False(PlaySoundAPI("sfx\no-such-sound.wav", 0, SND_NODEFAULT))
+        Assert.False(PlaySoundAPI("sfx\no-such-sound.wav", 0, SND_ASYNC Or SND_NODEFAULT))
         Dim aMedia As New MMedia
         Assert.False(aMedia.OpenMedia(AppPath() & "\music\no-such-tune.mp3"))
         Assert.Equal(0L, aMedia.Length)
