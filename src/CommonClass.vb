@@ -48,9 +48,9 @@ Public Class WordList
 		Dim newColl As New Collection
 		Dim wordData As WordDataClass
 
-		' 15 matches the size of the letter arrays, so it means no limit and the list is left
-		' untouched.
-		If (aMaxWordLen = 15) Then
+		' MAX_WORDLEN matches the size of the letter arrays, so it means no limit and the list is
+		' left untouched.
+		If (aMaxWordLen = MAX_WORDLEN) Then
 			Return m_WordListColl.Count
 		End If
 

@@ -275,7 +275,7 @@ Public Class FirstLetter
         End If
         If g_Profile.m_OneContact Then
             ' Example: m_ContactTime of 4 gives 1000.
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
         ' Contacts are active if either switch mode is on.
         m_Contacts.m_bActive = g_Profile.m_OneContact Or g_Profile.m_TwoContacts

@@ -213,7 +213,7 @@ Public Class FlyingWords
             m_Contacts.AddRect(HeapSprite.m_TextRect, 1)
         Next
         If g_Profile.m_StopGamesBtn <> 0 Then m_Contacts.AddRect(m_StopBtn.m_Rect, 0)
-        If g_Profile.m_OneContact <> 0 Then m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+        If g_Profile.m_OneContact <> 0 Then m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         ' Scanning stays off until every bee has flown, and BeeTimer_Tick turns it on.
         m_Contacts.m_bActive = False
     End Sub

@@ -195,7 +195,7 @@ Public Class FreeWrite
         m_Contacts.AddRect(m_OKBtn.m_Rect, 0)
         If g_Profile.m_StopGamesBtn Then m_Contacts.AddRect(m_Stopbtn.m_Rect, 0)
 
-        If g_Profile.m_OneContact Then m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+        If g_Profile.m_OneContact Then m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
 
         ' Scanning is active only with one or two contacts. The on-screen alphabet is also active
         ' when the profile enables it for this game.

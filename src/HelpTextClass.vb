@@ -7,9 +7,9 @@ Public Class HelpTextClass
     Private m_HelpSprite As New SpriteClass
 
     ''' <summary>
-    ''' Index 0 is never used: only game ids 1 to 12 are stored.
+    ''' Index 0 is never used: only game ids 1 to NUM_GAMES are stored.
     ''' </summary>
-    Private m_HelpShown(12) As Boolean
+    Private m_HelpShown(NUM_GAMES) As Boolean
     Private m_GamedId As Integer = 0
     Private m_Form As Form = Nothing
 
@@ -19,7 +19,7 @@ Public Class HelpTextClass
         m_Timer.Interval = 3000
         AddHandler m_Timer.Tick, AddressOf HideHelpText
 
-        For i As Integer = 0 To 12
+        For i As Integer = 0 To NUM_GAMES
             m_HelpShown(i) = False
         Next
 
@@ -38,7 +38,7 @@ Public Class HelpTextClass
     ''' </summary>
     Public Sub ShowHelpText(ByVal aGameId As Integer, ByRef aForm As Form)
 
-        If aGameId < 1 Or aGameId > 12 Then Exit Sub
+        If aGameId < 1 Or aGameId > NUM_GAMES Then Exit Sub
         If m_HelpShown(aGameId) And g_Profile.m_AlwaysHelp = 0 Then Exit Sub
         Dim aX, aY, aWidth, aHeight As Single
         ' Caption box is 20% in from the left, 60% wide, 1% from the top and 5% high. An 800x600

@@ -242,7 +242,7 @@ Partial Public Class HiddenLetter
         End If
 
         If g_Profile.m_OneContact Then
-            m_Contacts.StartOneContact((g_Profile.m_ContactTime * 250), False)
+            m_Contacts.StartOneContact((g_Profile.m_ContactTime * CONTACT_TIME), False)
         End If
 
         ' Space and Enter drive scanning only when a one- or two-contact mode is on.

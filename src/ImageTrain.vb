@@ -255,7 +255,7 @@ Public Class ImageTrain
         End If
 
         If g_Profile.m_OneContact <> 0 Then
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
         m_Contacts.m_bActive = ((g_Profile.m_OneContact Or g_Profile.m_TwoContacts) <> 0)
     End Sub

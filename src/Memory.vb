@@ -395,7 +395,7 @@ Public Class Memory
 
         If (g_Profile.m_OneContact <> 0) Then
             ' ContactTime is in quarter seconds. Example: 4 gives 1000 ms.
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
 
         ' set active

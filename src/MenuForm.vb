@@ -79,7 +79,7 @@ Public Class MenuForm
 
         ' Files are zero-padded, 01a to 09a and then 10a to 12a; frame a is loaded first so it
         ' becomes frame 1 (normal) and b becomes frame 2 (hover).
-        For i = 1 To 12
+        For i = 1 To NUM_GAMES
             tmpSprite = New SpriteClass
             If i < 10 Then
                 Call tmpSprite.Load(AppPath() & "\gfx\menu\0" & i.ToString & "a.png", Me, 0)
@@ -246,8 +246,8 @@ Public Class MenuForm
         End If
 
         If g_Profile.m_OneContact Then
-            ' The delay passed is m_ContactTime multiplied by 250.
-            m_Contacts.StartOneContact((g_Profile.m_ContactTime * 250), False)
+            ' The delay passed is m_ContactTime multiplied by CONTACT_TIME (250 ms).
+            m_Contacts.StartOneContact((g_Profile.m_ContactTime * CONTACT_TIME), False)
         End If
 
         ' Scanning input is taken only when one- or two-contact mode is on.

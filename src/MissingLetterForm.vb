@@ -212,7 +212,7 @@ Public Class MissingLetterForm
             m_Contacts.AddRect(m_StopBtn.m_Rect, 0)
         End If
         If g_Profile.m_OneContact <> 0 Then
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
         m_Contacts.m_bActive = (g_Profile.m_OneContact Or g_Profile.m_TwoContacts)
         m_KeyTable.m_bActive = (g_Profile.m_OneContact Or g_Profile.m_TwoContacts Or g_Profile.m_AlfaTable(g_GameId))

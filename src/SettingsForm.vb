@@ -38,7 +38,7 @@ Partial Public Class SettingsForm
         Dim aCheck As SpriteClass
         Dim aSpriteB As SpriteClass = Nothing
 
-        For i = 1 To 12
+        For i = 1 To NUM_GAMES
             aSpriteB = New SpriteClass
             ' File names are two digits with zero padding: i = 3 gives "03a.png" and "03b.png",
             ' and i = 11 gives "11a.png". Image a is frame 1 and b is frame 2.
@@ -342,8 +342,8 @@ Partial Public Class SettingsForm
         Dim aMayUseCaps As Integer = g_Profile.m_UseCaps(1)
 
         ' Runs only when m_SelGame is 0 (see the click handler), so slot 0 holds the all-games
-        ' values and is copied into slots 1 to 12.
-        For i = 1 To 12
+        ' values and is copied into slots 1 to NUM_GAMES.
+        For i = 1 To NUM_GAMES
             g_Profile.m_WordList(i) = g_Profile.m_WordList(m_SelGame)
             g_Profile.m_MaxWordLen(i) = g_Profile.m_MaxWordLen(m_SelGame)
             g_Profile.m_StartLetter(i) = g_Profile.m_StartLetter(m_SelGame)

@@ -311,7 +311,7 @@ Public Class WordCows
 
         If g_Profile.m_OneContact Then
             ' Contact time is multiplied by 250: a setting of 4 gives 1000.
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME)
         End If
 
         m_Contacts.m_bActive = (g_Profile.m_OneContact Or g_Profile.m_TwoContacts)

@@ -204,7 +204,7 @@ Public Class WordFarm
         End If
 
         If g_Profile.m_OneContact Then
-            m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
 
         m_Contacts.m_bActive = CBool(g_Profile.m_OneContact Or g_Profile.m_TwoContacts)

@@ -243,7 +243,7 @@ Public Class WordLaundry
 
 		If CBool(g_Profile.m_OneContact) Then
 			' For example, a contact time of 4 passes 1000.
-			m_Contacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+			m_Contacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
 		End If
 
 		m_Contacts.m_bActive = CBool(g_Profile.m_OneContact Or g_Profile.m_TwoContacts)

@@ -448,13 +448,13 @@ Public Class WordPuzzle
         If g_Profile.m_StopGamesBtn Then m_SelectContacts.AddRect(m_StopBtn.m_Rect, 0)
 
         If g_Profile.m_OneContact Then
-            m_SelectContacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_SelectContacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
 
         m_PlaceContacts.ClearPoints()
         m_PlaceContacts.AddRectColl(m_DropPos)
         If g_Profile.m_OneContact Then
-            m_PlaceContacts.StartOneContact(g_Profile.m_ContactTime * 250, False)
+            m_PlaceContacts.StartOneContact(g_Profile.m_ContactTime * CONTACT_TIME, False)
         End If
 
         ' Selecting is active only in one or two contact mode. Placing stays off until a piece is
