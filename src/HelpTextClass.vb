@@ -10,7 +10,7 @@ Public Class HelpTextClass
     ''' Index 0 is never used: only game ids 1 to NUM_GAMES are stored.
     ''' </summary>
     Private m_HelpShown(NUM_GAMES) As Boolean
-    Private m_GamedId As Integer = 0
+    Private m_GameId As Integer = 0
     Private m_Form As Form = Nothing
 
     Sub New()
